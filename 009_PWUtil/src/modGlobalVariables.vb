@@ -1,0 +1,13 @@
+Imports PWID
+
+''' <summary>
+''' Shared references that are Nothing until some code assigns them.
+''' </summary>
+Module modGlobalVariables
+
+	Public PWBO As IQuaneVelKernel
+	Public PWBOLog As IQuaneVelLog
+	Public PWBOError As IQuaneVelErrorHandler
+
+
+End Module
