@@ -52,4 +52,15 @@ Public Class clsControl
 		End Try
 	End Function
 
+	''' <summary>
+	''' As GetLabelObj, for a Button.
+	''' </summary>
+	Public Shared Function GetButtonObj(ByRef ctrls As Control.ControlCollection, ByVal name As String, Optional ByVal index As Long = -1) As Button
+		Try
+			Return GetControl(ctrls, name, index)
+		Catch ex As Exception
+			Return Nothing
+		End Try
+	End Function
+
 End Class

@@ -3,16 +3,64 @@ Option Explicit On
 
 Public Class clsInifile
     ''' <summary>
-    ''' ANSI entry points, so strings are marshalled as ANSI.
+    ''' Managed stand-ins for the INI functions of kernel32, which this platform lacks. Sections
+    ''' and keys are matched without regard to case; lpReturnedString receives the value (or
+    ''' lpDefault) cut to nSize - 1 characters and ended by a null.
     ''' </summary>
-    Public Declare Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" ( _
-                    ByVal lpApplicationName As String, ByVal lpKeyName As String, _
+    Public Shared Function WritePrivateProfileString(ByVal lpApplicationName As String, ByVal lpKeyName As String, _
                     ByVal lpString As String, ByVal lpFileName As String) As Integer
+        Dim lines As New List(Of String)
+        Dim i As Integer = FindKey(lpApplicationName, lpKeyName, lpFileName, lines)
+        If i = -1 Then
+            lines.Add("[" & lpApplicationName & "]")
+            lines.Add(lpKeyName & "=" & lpString)
+        ElseIf i < 0 Then
+            lines.Insert(-i - 2, lpKeyName & "=" & lpString)
+        Else
+            lines(i) = lpKeyName & "=" & lpString
+        End If
+        System.IO.File.WriteAllLines(lpFileName, lines.ToArray, System.Text.Encoding.Default)
+        Return 1
+    End Function
 
-    Public Declare Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringA" ( _
-                    ByVal lpApplicationName As String, ByVal lpKeyName As String, _
-                    ByVal lpDefault As String, ByVal lpReturnedString As String, _
+    Public Shared Function GetPrivateProfileString(ByVal lpApplicationName As String, ByVal lpKeyName As String, _
+                    ByVal lpDefault As String, ByRef lpReturnedString As String, _
                     ByVal nSize As Integer, ByVal lpFileName As String) As Integer
+        Dim lines As New List(Of String)
+        Dim value As String = lpDefault
+        Dim i As Integer = FindKey(lpApplicationName, lpKeyName, lpFileName, lines)
+        If i >= 0 Then
+            value = Trim(Mid(lines(i), InStr(lines(i), "=") + 1))
+        End If
+        value = Left(value, nSize - 1)
+        lpReturnedString = value & Chr(0)
+        Return Len(value)
+    End Function
+
+    ''' <summary>
+    ''' Reads the file into lines and returns the index of the key's line; else -1 where the section
+    ''' is missing, or -(n + 2) where the key is missing and a new key line belongs at index n.
+    ''' </summary>
+    Private Shared Function FindKey(ByVal section As String, ByVal key As String, ByVal file As String, ByVal lines As List(Of String)) As Integer
+        Dim intRet As Integer = -1
+        Dim inSection As Boolean = False
+        Dim line As String
+        If System.IO.File.Exists(file) Then
+            lines.AddRange(System.IO.File.ReadAllLines(file, System.Text.Encoding.Default))
+        End If
+        For i As Integer = 0 To lines.Count - 1
+            line = Trim(lines(i))
+            If line.StartsWith("[") Then
+                If inSection Then Return intRet
+                inSection = (String.Compare(line, "[" & section & "]", True) = 0)
+                If inSection Then intRet = -(i + 1) - 2
+            ElseIf inSection And InStr(line, "=") > 0 Then
+                If String.Compare(Trim(Left(line, InStr(line, "=") - 1)), key, True) = 0 Then Return i
+                intRet = -(i + 1) - 2
+            End If
+        Next
+        Return intRet
+    End Function
 
     ''' <summary>
     ''' The API result is ignored, so True only means the call did not throw.

@@ -17,6 +17,15 @@ Public Class clsPWBase
     ''' </summary>
     Public Overridable ReadOnly Property id() As String Implements IPACTwareDescriptor.id
         Get
+            Return IPACTwareDescriptor_id
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The id that id reports; derived types override this one.
+    ''' </summary>
+    Public Overridable ReadOnly Property IPACTwareDescriptor_id() As String
+        Get
             If m_Id = "" Then
                 m_Id = clsGuid.GetGuid()
             End If
@@ -26,6 +35,12 @@ Public Class clsPWBase
     End Property
 
     Public Overridable ReadOnly Property typ() As PWID.PACTwareEnumObjectTyp Implements IPACTwareDescriptor.typ
+        Get
+            Return IPACTwareDescriptor_typ
+        End Get
+    End Property
+
+    Public Overridable ReadOnly Property IPACTwareDescriptor_typ() As PWID.PACTwareEnumObjectTyp
         Get
             Return PWID.PACTwareEnumObjectTyp.PWGeneral
         End Get
@@ -67,12 +82,24 @@ Public Class clsPWBase
 
     Public Overridable ReadOnly Property Icon() As System.Drawing.Icon Implements IPACTwareInfomation.Icon
         Get
+            Return IPACTwareInfomation_Icon
+        End Get
+    End Property
+
+    Public Overridable ReadOnly Property IPACTwareInfomation_Icon() As System.Drawing.Icon
+        Get
             Dim ico As Icon = Nothing
             Return ico
         End Get
     End Property
 
     Public Overridable ReadOnly Property Name() As String Implements IPACTwareInfomation.Name
+        Get
+            Return IPACTwareInfomation_Name
+        End Get
+    End Property
+
+    Public Overridable ReadOnly Property IPACTwareInfomation_Name() As String
         Get
             Return "PW Object"
         End Get

@@ -3,7 +3,7 @@ Imports PWID
 ''' <summary>
 ''' Shared references that are Nothing until some code assigns them.
 ''' </summary>
-Module modGlobalVariables
+Public Module modGlobalVariables
 
 	Public PWBO As IQuaneVelKernel
 	Public PWBOLog As IQuaneVelLog
