@@ -90,6 +90,33 @@ namespace WelraTo
 		void Analyse();
 		[DispId(0x60030057)]
 		void PrintParameter([In] int hdc);
+		/// <summary>
+		/// The properties below are appended after the methods; their DispIds continue the
+		/// method range and are not taken from a type library.
+		/// </summary>
+		[DispId(0x60030058)]
+		string typename { [param: MarshalAs(UnmanagedType.BStr), In] set; }
+		[DispId(0x60030059)]
+		int Language { [param: In] set; }
+		/// <summary>
+		/// The parameter collection; callers index it by parameter name, .Parameter(name).
+		/// Assigning it back hands the changed parameters to the driver.
+		/// </summary>
+		[DispId(0x6003005a)]
+		QuaneVelParameters Parameter { [return: MarshalAs(UnmanagedType.Interface)] get; [param: MarshalAs(UnmanagedType.Interface), In] set; }
+		[DispId(0x6003005b)]
+		QuaneVelEvent DTMEvent { [param: MarshalAs(UnmanagedType.Interface), In] set; }
+		[DispId(0x6003005c)]
+		QuaneVelConfigDTMs ChildDTMs { [return: MarshalAs(UnmanagedType.Interface)] get; [param: MarshalAs(UnmanagedType.Interface), In] set; }
+		[DispId(0x6003005d)]
+		QuaneVelConfigDTM ParentDTM { [param: MarshalAs(UnmanagedType.Interface), In] set; }
+		[DispId(0x6003005e)]
+		bool Connected { get; }
+		/// <summary>
+		/// A bit mask of DTM_TYPE values.
+		/// </summary>
+		[DispId(0x6003005f)]
+		int dtmtype { get; [param: In] set; }
 	}
 	/// <summary>
 	/// DefaultMember("Item") together with DispId 0 makes Item the default member, so late-bound
@@ -115,6 +142,11 @@ namespace WelraTo
 		new IEnumerator GetEnumerator();
 		[DispId(0x60030004)]
 		void Remove([MarshalAs(UnmanagedType.Struct), In] object Index);
+		/// <summary>
+		/// Positions run from 1 to Count. Remove takes a position or a driver object.
+		/// </summary>
+		[DispId(0x60030005)]
+		int Count { get; }
 	}
 	/// <summary>
 	/// This interface must keep the same vtable order as _QuaneVelConfigDTMs, because the layout is
@@ -174,6 +206,13 @@ namespace WelraTo
 		/// </summary>
 		[DispId(0), SpecialName]
 		void let_value([MarshalAs(UnmanagedType.Struct), In] object p0);
+		[DispId(0x60030001)]
+		string name { [return: MarshalAs(UnmanagedType.BStr)] get; [param: MarshalAs(UnmanagedType.BStr), In] set; }
+		/// <summary>
+		/// Read and write access to the default value; let_value above stays the put-only entry.
+		/// </summary>
+		[DispId(0)]
+		object value { [return: MarshalAs(UnmanagedType.Struct)] get; [param: MarshalAs(UnmanagedType.Struct), In] set; }
 	}
 
 	/// <summary>
@@ -211,6 +250,10 @@ namespace WelraTo
 		// Methoden
 		[MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime), DispId(0), SpecialName]
 		public virtual extern void let_value([MarshalAs(UnmanagedType.Struct), In] object p0);
+		[DispId(0x60030001)]
+		public virtual extern string name { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)][return: MarshalAs(UnmanagedType.BStr)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)][param: MarshalAs(UnmanagedType.BStr), In] set; }
+		[DispId(0)]
+		public virtual extern object value { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)][return: MarshalAs(UnmanagedType.Struct)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)][param: MarshalAs(UnmanagedType.Struct), In] set; }
 	}
 
 	/// <summary>
@@ -239,6 +282,55 @@ namespace WelraTo
 		public virtual extern IEnumerator GetEnumerator();
 		[DispId(0x60030003), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
 		public virtual extern void Remove([In, MarshalAs(UnmanagedType.Struct)] object Index);
+		/// <summary>
+		/// The indexer of QuaneVelParameters; explicit, because Item is already the method above.
+		/// </summary>
+		[DispId(0)]
+		extern QuaneVelParameter QuaneVelParameters.this[[In, MarshalAs(UnmanagedType.Struct)] object Index] { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)][return: MarshalAs(UnmanagedType.Interface)] get; }
+	}
+
+	/// <summary>
+	/// Coclass interfaces: each carries the GUID of its dual interface, and CoClass tells the
+	/// compiler which class New would create. The driver, its collection and its parameters are
+	/// declared under the PACTware names the device object uses; the QuaneVel names used in this
+	/// part point to them (GlobalUsings.cs). PACTwareConfigDTM also takes the driver's events.
+	/// </summary>
+	[ComImport, Guid("CF550128-985C-11D4-9515-0050DA5F994D"), CoClass(typeof(QuaneVelConfigDTMClass))]
+	public interface PACTwareConfigDTM : _QuaneVelConfigDTM, __PACTwareConfigDTM_Event
+	{
+	}
+	[ComImport, Guid("CF55012B-985C-11D4-9515-0050DA5F994D"), CoClass(typeof(QuaneVelConfigDTMsClass))]
+	public interface PACTwareConfigDTMs : _QuaneVelConfigDTMs
+	{
+	}
+	/// <summary>
+	/// The dual interface names a method as its default member, and Visual Basic indexes only
+	/// through a default property. The indexer gives callers params(name) and params(position).
+	/// </summary>
+	[ComImport, Guid("CF550120-985C-11D4-9515-0050DA5F994D"), CoClass(typeof(QuaneVelParametersClass))]
+	public interface PACTwareParameters : _PACTwareParameters
+	{
+		[DispId(0)]
+		PACTwareParameter this[[MarshalAs(UnmanagedType.Struct), In] object Index] { [return: MarshalAs(UnmanagedType.Interface)] get; }
+	}
+	[ComImport, Guid("CF55011E-985C-11D4-9515-0050DA5F994D"), CoClass(typeof(QuaneVelParameterClass))]
+	public interface PACTwareParameter : _QuaneVelParameter
+	{
+	}
+	[ComImport, Guid("CF55011F-985C-11D4-9515-0050DA5F994D"), CoClass(typeof(QuaneVelContextMenueClass))]
+	public interface QuaneVelContextMenue : _QuaneVelContextMenue
+	{
+	}
+	[ComImport, Guid("CF55011D-985C-11D4-9515-0050DA5F994D"), CoClass(typeof(QuaneVelEventClass))]
+	public interface QuaneVelEvent : _QuaneVelEvent
+	{
+	}
+	/// <summary>
+	/// An entry of a context menu. Nothing calls a member of it, so none is declared, and its
+	/// GUID is not known; it is therefore a plain managed interface.
+	/// </summary>
+	public interface QuaneVelContextMenueItem
+	{
 	}
 
 

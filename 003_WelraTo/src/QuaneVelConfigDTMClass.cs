@@ -77,5 +77,28 @@ namespace WelraTo
 		/// </summary>
 		[DispId(1610809431)]
 		public virtual extern void PrintParameter([In] Int32 hdc);
+		[DispId(1610809432)]
+		public virtual extern String typename { [param: MarshalAs(UnmanagedType.BStr), In] set; }
+		[DispId(1610809433)]
+		public virtual extern Int32 Language { [param: In] set; }
+		[DispId(1610809434)]
+		public virtual extern QuaneVelParameters Parameter { [return: MarshalAs(UnmanagedType.Interface)] get; [param: MarshalAs(UnmanagedType.Interface), In] set; }
+		[DispId(1610809435)]
+		public virtual extern QuaneVelEvent DTMEvent { [param: MarshalAs(UnmanagedType.Interface), In] set; }
+		[DispId(1610809436)]
+		public virtual extern QuaneVelConfigDTMs ChildDTMs { [return: MarshalAs(UnmanagedType.Interface)] get; [param: MarshalAs(UnmanagedType.Interface), In] set; }
+		[DispId(1610809437)]
+		public virtual extern QuaneVelConfigDTM ParentDTM { [param: MarshalAs(UnmanagedType.Interface), In] set; }
+		[DispId(1610809438)]
+		public virtual extern Boolean Connected { get; }
+		[DispId(1610809439)]
+		public virtual extern Int32 dtmtype { get; [param: In] set; }
+			/// <summary>
+			/// Events of the source interface __QuaneVelConfigDTM, one per source method.
+			/// </summary>
+		public virtual extern event __QuaneVelConfigDTM_ChangeEventHandler Change;
+		public virtual extern event __QuaneVelConfigDTM_BusyEventHandler Busy;
+		public virtual extern event __QuaneVelConfigDTM_ProtocollEventHandler Protocoll;
+		public virtual extern event __QuaneVelConfigDTM_ConnectRequestEventHandler ConnectRequest;
 	}
 }

@@ -31,5 +31,7 @@ namespace WelraTo
 		public virtual extern IEnumerator GetEnumerator();
 		[DispId(1610809348)]
 		public virtual extern void Remove([MarshalAs(UnmanagedType.Struct), In] Object Index);
+		[DispId(1610809349)]
+		public virtual extern Int32 Count { get; }
 	}
 }
