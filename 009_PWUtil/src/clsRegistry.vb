@@ -15,7 +15,7 @@ Public Class clsRegistry
         Dim arr As String()
         Dim x As Integer
         Try
-            phKey = hKey.OpenSubKey(Section, False)
+            phKey = hKey.OpenSubKey(KeyPath(Section), False)
             col = New Microsoft.VisualBasic.Collection
             arr = phKey.GetSubKeyNames()
             For x = 0 To UBound(arr)
@@ -62,7 +62,7 @@ Public Class clsRegistry
         Dim ex As Exception
         Try
             If subsection <> "" Then mainsection = mainsection & "\" & subsection
-            ky = hKey.OpenSubKey(mainsection, False)
+            ky = hKey.OpenSubKey(KeyPath(mainsection), False)
             GetRegValue = ky.GetValue(Key, defval)
             Exit Function
         Catch ex
@@ -84,9 +84,9 @@ Public Class clsRegistry
         Try
             ret = False
             If subsection <> "" Then mainsection = mainsection & "\" & subsection
-            ky = hKey.OpenSubKey(mainsection, True)
+            ky = hKey.OpenSubKey(KeyPath(mainsection), True)
             If ky Is Nothing Then
-                ky = hKey.CreateSubKey(mainsection)
+                ky = hKey.CreateSubKey(KeyPath(mainsection))
             End If
             ky.SetValue(Key, value)
             ret = True
@@ -103,7 +103,7 @@ Public Class clsRegistry
                                              ByVal key As String) As String()
         Dim regkey As RegistryKey
 
-        regkey = hKey.OpenSubKey(key, False)
+        regkey = hKey.OpenSubKey(KeyPath(key), False)
         If Not IsNothing(regkey) Then
             Return regkey.GetSubKeyNames
         Else
@@ -123,7 +123,7 @@ Public Class clsRegistry
         Dim ex As Exception
 
         Try
-            ky = hKey.OpenSubKey(lpszSubKey, action = REG_WRITE_ALLOWED)
+            ky = hKey.OpenSubKey(KeyPath(lpszSubKey), action = REG_WRITE_ALLOWED)
             ret = True
         Catch ex
             'nix tun
@@ -133,5 +133,15 @@ Public Class clsRegistry
         RegActionAllowed = ret
 
 
+    End Function
+    ''' <summary>
+    ''' The registry on this platform does not join key names as Windows does: a doubled or
+    ''' trailing separator names another key. Both are dropped here.
+    ''' </summary>
+    Private Shared Function KeyPath(ByVal section As String) As String
+        While InStr(section, "\\") > 0
+            section = Replace(section, "\\", "\")
+        End While
+        Return section.TrimEnd("\"c)
     End Function
 End Class
