@@ -11,6 +11,7 @@ Imports PWID
 Public Class clsProjectNodeClipboard
     Inherits clsPWBase
     Implements PWID.IPACTwareProjectNode, PWID.IPACTwarePersistentData, PWID.IPACTwareProjectNodeTopology
+    Implements PWID.IPACTwareObjectEvents
     Private m_Caption As String
     Private m_ChildsCol As clsProjectNodeCollection
     Private m_ParentsCol As PWID.IPACTwareProjectNodeCollection
@@ -632,6 +633,8 @@ Friend Class clsProjectDownloadHelper
         End If
         If accept Then
             m_Progress = New clsProgressAction(AddressOf DownloadCallback, Me, MainLanguage.GetString(TypeName(Me), "Download", "Download"))
+            ' Without a progress window nothing was downloaded.
+            accept = False
             If m_Progress.Start() Then
                 accept = True
             End If

@@ -167,7 +167,7 @@ Public Class clsCatalogueNodeCollection
         attr.Value = Desc.id
         sect.Attributes.Append(attr)
         attr = xdoc.CreateAttribute(CCAT_CREATORVERSION)
-        attr.Value = Desc.version
+        attr.Value = CType(Desc, IPACTwareInfomation).version
         sect.Attributes.Append(attr)
         attr = xdoc.CreateAttribute(CCAT_VERSION)
         attr.Value = CCATALOGUE_VERSION
@@ -190,7 +190,7 @@ Public Class clsCatalogueNodeCollection
             attr.Value = Desc.id
             sect.Attributes.Append(attr)
             attr = xdoc.CreateAttribute(CCAT_VERSION)
-            attr.Value = Desc.version
+            attr.Value = CType(Desc, IPACTwareInfomation).version
             sect.Attributes.Append(attr)
             ' This device id is what ReadCatalogue looks up in DeviceObjects when the file is
             ' loaded.

@@ -74,7 +74,7 @@ Public Class clsPACTwareAction
                 node = scancol.Item(i)
                 node.Visible = oldvis.Item(node.Name & node.DeviceTypeid, True)
             Next i
-            PWBOPriv.Catalogue = m_CatalogueScan
+            PWBOPriv.CatalogueCollection = m_CatalogueScan
             For i = 1 To m_CallbackCol.Count
                 actioneventsink = m_CallbackCol.Item(i)
                 ' Listeners are told True here, also after a cancel.

@@ -10,8 +10,9 @@ Imports System.Runtime.InteropServices
 Friend Class clsPWBO
     Inherits clsPWBOExtern
 #Else
-Friend Class clsPWBO
-	Inherits clsPWBOInternal
+' The kernel itself is declared in clsPWBO.vb; outside the MAC build this part adds nothing.
+Partial Public Class clsPWBO
+	Inherits clsPACTwareAction
 #End If
 
 End Class

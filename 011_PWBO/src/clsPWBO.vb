@@ -412,6 +412,11 @@ Public Class clsPWBO
         Try
             TraceIn()
 
+            ' The parts that report through PWUtil's globals reach this kernel from now on.
+            PWUtil.modGlobalVariables.PWBO = Me
+            PWUtil.modGlobalVariables.PWBOLog = Me
+            PWUtil.modGlobalVariables.PWBOError = Me
+
             'Open Sub Instances
             PACTware = New PWUtil.clsPACTware()
             MainLanguage = New PWUtil.clsLanguage(PACTware, LANGDESFILE, "PWHLPGER.CHM", "GER", "Deutsch", 1031)
@@ -589,6 +594,10 @@ Public Class clsPWBO
 
             PACTware = Nothing
 
+            PWUtil.modGlobalVariables.PWBO = Nothing
+            PWUtil.modGlobalVariables.PWBOLog = Nothing
+            PWUtil.modGlobalVariables.PWBOError = Nothing
+
             TraceOut(Nothing)
         Catch ex As Exception
             ShowExeption(ex)
@@ -741,7 +750,7 @@ Public Class clsPWBO
 
     Private ReadOnly Property _
         IPACTwareErrorHandler_Item(ByVal id As Object) _
-        As PWID.IPACTwareErrorDescriptor Implements PWID.IPACTwareErrorHandler.Item
+        As PWID.IPACTwareErrorDescriptor Implements PWID.IPACTwareErrorHandler.ErrorItem
         Get
             IPACTwareErrorHandler_Item = Nothing
             Try
@@ -932,7 +941,7 @@ Public Class clsPWBO
         End Get
     End Property
 
-    Private ReadOnly Property IPACTwareLog_Item(ByVal id) As PWID.IPACTwareLogDescriptor Implements PWID.IPACTwareLog.Item
+    Private ReadOnly Property IPACTwareLog_Item(ByVal id) As PWID.IPACTwareLogDescriptor Implements PWID.IPACTwareLog.LogItem
         Get
             Try
                 ' id may be a 1-based position or a descriptor id key. An unknown one returns

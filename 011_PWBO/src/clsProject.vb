@@ -894,7 +894,7 @@ Public Class clsProject
         End Try
     End Sub
 
-    Public Sub OnVisible(ByVal descriptor As PWID.IPACTwareDescriptor, ByVal visible As Boolean) Implements PWID.IPACTwareDeviceEvents.OnVisible
+    Public Sub OnVisible(ByVal descriptor As PWID.IPACTwareDescriptor, ByVal visible As Boolean) Implements PWID.IPACTwareProjectNodeEvents.OnVisible
         Try
             TraceIn()
             TraceOut(Nothing)
@@ -906,7 +906,7 @@ Public Class clsProject
     '******************************************************************
     'Description      : Node triggered the OnCaption call.
     '******************************************************************
-    Public Sub OnCaption(ByVal descriptor As PWID.IPACTwareDescriptor, ByVal caption As String) Implements PWID.IPACTwareDeviceEvents.OnCaption
+    Public Sub OnCaption(ByVal descriptor As PWID.IPACTwareDescriptor, ByVal caption As String) Implements PWID.IPACTwareProjectNodeEvents.OnCaption
         Try
             TraceIn()
             TraceOut(Nothing)
@@ -918,7 +918,7 @@ Public Class clsProject
     '******************************************************************
     'Description      : Node triggered the OnChangeState call.
     '******************************************************************
-    Public Sub OnChangeState(ByVal descriptor As PWID.IPACTwareDescriptor, ByVal state As PWID.PACTwareEnumNodeChangeState) Implements PWID.IPACTwareDeviceEvents.OnChangeState
+    Public Sub OnChangeState(ByVal descriptor As PWID.IPACTwareDescriptor, ByVal state As PWID.PACTwareEnumNodeChangeState) Implements PWID.IPACTwareProjectNodeEvents.OnChangeState
         Try
             TraceIn()
             'Async handler
@@ -934,7 +934,7 @@ Public Class clsProject
     '******************************************************************
     'Description      : Node triggered the OnIcon
     '******************************************************************
-    Public Sub OnIcon(ByVal descriptor As PWID.IPACTwareDescriptor, ByVal icon As System.Drawing.Icon) Implements PWID.IPACTwareDeviceEvents.OnIcon
+    Public Sub OnIcon(ByVal descriptor As PWID.IPACTwareDescriptor, ByVal icon As System.Drawing.Icon) Implements PWID.IPACTwareProjectNodeEvents.OnIcon
         Try
             TraceIn()
             TraceOut(Nothing)
@@ -946,7 +946,7 @@ Public Class clsProject
     '******************************************************************
     'Description      : Node triggered the OnOnlineState
     '******************************************************************
-    Public Sub OnOnlineState(ByVal descriptior As PWID.IPACTwareDescriptor, ByVal state As PWID.PACTwareEnumNodeOnlineState) Implements PWID.IPACTwareDeviceEvents.OnOnlineState
+    Public Sub OnOnlineState(ByVal descriptior As PWID.IPACTwareDescriptor, ByVal state As PWID.PACTwareEnumNodeOnlineState) Implements PWID.IPACTwareProjectNodeEvents.OnOnlineState
         Dim node As PWID.IPACTwareProjectNode
         Dim connected As Boolean
         Dim projecteventobject As PWID.IPACTwareProjectEvents

@@ -81,6 +81,8 @@ Friend Class clsProjectDisconnectHelper
             proxy = CType(m_CurrentNode, PWID.IPACTwareProjectNodeInt)
             ChainCol = CType(PWBO.Project(), clsProject).CallbackCol
 
+            ' With no listener at all nobody refuses.
+            result = True
             For i = 1 To ChainCol.Count
                 [Event] = CType(ChainCol.Item(i), PWID.IPACTwareProjectEvents)
 
@@ -222,7 +224,7 @@ Friend Class clsProjectDisconnectHelper
             helper.Progress.Max = helper.Col.Count + 2
 
             With helper.Progress
-                .SetState(1)
+                .SetState(1, "")
             End With
 
             result = helper.DisconnectNextNode()
@@ -494,10 +496,6 @@ Friend Class clsProjectConnectHelper
         Loop
 
         If Not result Then
-            m_CurrentNode = Nothing
-        End If
-
-        If Not result Then
             If Not m_CurrentNode Is Nothing Then
                 m_CurrentNode.RemoveEventSink(Me)
                 m_CurrentNode = Nothing
@@ -613,7 +611,7 @@ Friend Class clsProjectConnectHelper
             helper.Progress.Max = helper.Col.Count + 2
 
             With helper.Progress
-                .SetState(1)
+                .SetState(1, "")
             End With
 
             result = helper.ConnectNextNode()

@@ -121,6 +121,7 @@ Friend Class clsProjectRemoveNodeHelper
             Dim index As Long
             ' Listeners are asked in order and the first refusal stops the loop. A Nothing entry
             ' counts as approval.
+            childok = True
             For index = 1 To project.Count
                 Dim parray As PWID.IPACTwareProjectEvents = _
                     CType(project.Item(index, Nothing), PWID.IPACTwareProjectEvents)

@@ -333,6 +333,8 @@ Friend Class clsProjectUploadHelper
                            AddressOf UploadCallback, _
                            Me, _
                            MainLanguage.GetString(TypeName(Me), "Upload", "Upload"))
+            ' Without a progress window nothing was uploaded.
+            retval = False
             If (m_Progress.Start) Then
                 retval = True
             End If
