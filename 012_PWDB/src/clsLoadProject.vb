@@ -102,7 +102,7 @@ Friend Class clsLoadProject
             progress = progress + dif
             m_PWWindow.OnProgress(progress, status)
             'Projekt starten
-            ok = PWBO.NewProject(m_FileName, PACTwareEnumSaveMode.NEWPROJECT)
+            ok = CType(PWBO, IPACTwareAction).NewProject(m_FileName, PACTwareEnumSaveMode.NEWPROJECT)
 
             element = xml.GetFirstChildElement(element)
             ' Nodes already loaded as the parent of an earlier node are skipped inside

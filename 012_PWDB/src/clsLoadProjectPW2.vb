@@ -470,9 +470,8 @@ Partial Friend Class clsLoadProjectPW2
 
                                         Dim ByteArray() As Byte
 
-                                        ' ReDim with Len gives Len+1 bytes, so the last byte stays
-                                        ' 0. For example, "AB" becomes 65,66,0.
-                                        ReDim ByteArray(Len(keyValue))
+                                        ' One byte per character: "AB" becomes 65,66.
+                                        ReDim ByteArray(Len(keyValue) - 1)
 
                                         For z = 1 To Len(keyValue)
                                             ByteArray(z - 1) = Asc(Mid(keyValue, z, 1))

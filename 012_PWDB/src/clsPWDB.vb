@@ -335,7 +335,7 @@ Public Class clsPWDB
 
             ' The dialog opens for an empty name or a "PW" extension, so older projects are never
             ' written back in their own format.
-            If name = "" Or PWUtil.clsFile.GetExtension(name) = "PW" Then
+            If name = "" Or String.Compare(PWUtil.clsFile.GetExtension(name), "PW", True) = 0 Then
                 sfd = New SaveFileDialog
 
                 With sfd

@@ -84,7 +84,7 @@ Friend Class clsSaveProject
                 xmlelement = xmltx.AddElement(xmltx, CPROJ_HEAD)
                 xmlsub = xmltx.AddElement(xmlelement, CPROJ_MAIN)
                 xmltx.AddAttribute(xmlsub, CPROJ_CREATORID, CType(m_PWDB, PWID.IPACTwareDescriptor).id)
-                xmltx.AddAttribute(xmlsub, CPROJ_CREATORVERSION, CType(m_PWDB, PWID.IPACTwareDescriptor).version)
+                xmltx.AddAttribute(xmlsub, CPROJ_CREATORVERSION, CType(m_PWDB, PWID.IPACTwareInfomation).version)
                 xmltx.AddAttribute(xmlsub, CPROJ_VERSION, CPROJECTVERSION)
 
                 xmlsub = xmltx.AddElement(xmlelement, CPROJ_NODES)

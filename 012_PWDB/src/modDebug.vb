@@ -15,10 +15,6 @@ Module modDebug
     Public Const PROT_ERROR As Integer = 1
     Public Const PROT_TRACE As Integer = 2
 
-    Private Declare Auto Function FindWindow Lib "user32" _
-   (ByVal lpClassName As Integer, ByVal lpWindowName As String) _
-    As Integer
-
     Private m_DebugClass As PWUtil.clsDebug
     Private m_TracObj As Object = Nothing
     Private m_Initialized As Boolean = False
@@ -36,9 +32,10 @@ Module modDebug
 
         ' Instantioiern der Debug Klasse 
         m_DebugClass = New PWUtil.clsDebug
+        m_Initialized = True
 
         ' No tracer object is created when no window with this title exists.
-        If FindWindow(0, "SELBERO Debug Tracer") = 0 Then Exit Sub
+        If Not Array.Exists(Process.GetProcesses(), Function(p As Process) p.MainWindowTitle = "SELBERO Debug Tracer") Then Exit Sub
 
         Try
             ' COM object created by ProgID. If creation fails, output goes only to the log.

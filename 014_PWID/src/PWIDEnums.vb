@@ -7,9 +7,9 @@ Public Enum PACTwareEnumObjectTyp
     PWKernel = 2
     PROJECLIPNODE = 3
     EngDatabase = 4
-    OBJT_DEVICE_TOPOLOGY = 5
+    OBJT_DEVICE_TOPOLOGY = 7
     OBJ_DEVICE = 6
-    PW_VIEW = 7
+    PW_VIEW = 5
     pwoUserAuthentication = 8
 End Enum
 

@@ -1,0 +1,81 @@
+Partial Friend Class clsLoadProjectPW2
+
+#Region "Kanalknoten anlegen"
+    ''' <summary>
+    ''' Legt unter dem Kommunikationsknoten id einen Kanalknoten je Protokoll an, das sein
+    ''' Katalogeintrag unterstützt. Der Kanal ist der private Katalogeintrag desselben Herstellers,
+    ''' der dieses Protokoll verlangt; ohne solchen Eintrag entsteht kein Kanal. Ein einzelner Kanal
+    ''' wird versteckt, seine Kinder erscheinen dann direkt unter dem Kommunikationsknoten. Die
+    ''' Zeilen der Datei finden ihren Kanal über ChannelNumber als Index in Childs.
+    ''' </summary>
+    Private Sub CreateChannelNodes(ByVal id As String)
+        Dim hNode As PWID.IPACTwareProjectNode
+        Dim hCatNodeCol As PWID.IPACTwareCatalogueNodeCollection
+        Dim hCatNode, hCat, hChannelCat As PWID.IPACTwareCatalogueNode
+        Dim hProtocol As PWID.IPACTwareProtocol
+        Dim lngChannel, lngCat, lngProt As Integer
+        Dim strChannelId As String
+
+        Try
+            TraceIn()
+
+            hNode = PWBO.Project.GetProjectNode(id)
+            If Not hNode Is Nothing Then
+                hCatNode = hNode.CatalogueObject
+                hCatNodeCol = PWBO.Catalogue
+                ' Kanalknoten nur anzeigen, wenn es mehr als einen gibt
+                m_ChannelVisible = hCatNode.SupportedProtocols.Count > 1
+
+                For lngChannel = 1 To hCatNode.SupportedProtocols.Count
+                    hProtocol = hCatNode.SupportedProtocols.Item(lngChannel)
+
+                    ' Katalogeintrag des Kanals suchen
+                    hChannelCat = Nothing
+                    For lngCat = 1 To hCatNodeCol.Count
+                        hCat = hCatNodeCol.Item(lngCat)
+                        If hCat.PrivateNode And UCase(hCat.Vendor) = UCase(hCatNode.Vendor) Then
+                            For lngProt = 1 To hCat.RequiredProtocols.Count
+                                If hCat.RequiredProtocols.Item(lngProt).Id = hProtocol.Id Then hChannelCat = hCat
+                            Next
+                        End If
+                        If Not hChannelCat Is Nothing Then Exit For
+                    Next
+
+                    If Not hChannelCat Is Nothing Then
+                        ' beschreiben Kanalknoten erzeugen
+                        Dim ms As New System.IO.MemoryStream
+                        Dim rw As New System.Resources.ResXResourceWriter(ms)
+
+                        strChannelId = PWUtil.clsGuid.GetGuid
+                        rw.AddResource(CNODE_VERSION, "1")
+                        rw.AddResource(CNODE_VENDOR, hChannelCat.Vendor)
+                        rw.AddResource(CNODE_ID, strChannelId)
+                        rw.AddResource(CNODE_NICNAME, hChannelCat.Name)
+                        rw.AddResource(CNODE_TYPE, CNODETYPE_CHANNEL)
+                        rw.AddResource(CNODE_NAME, hChannelCat.Name)
+                        rw.AddResource(CNODE_SINGLECHANNEL, Not m_ChannelVisible)
+                        rw.AddResource(CNODE_PROTOCOLL, hProtocol.Name)
+                        rw.AddResource(CNODE_PROTOCOLLID, hProtocol.Id)
+                        ' die Kanalnummer wie in der PW2-Datei: Parameter ChannelNumber, Datentyp 3
+                        ' (Int32), zum Kommunikationsknoten id
+                        rw.AddResource(CNODE_DATAID, id)
+                        rw.AddResource(CNODE_DATA, lngChannel)
+                        rw.AddResource(CNODE_PAR_NAME, "ChannelNumber")
+                        rw.AddResource(CNODE_PAR_DATATYPE, 3)
+                        rw.Generate()
+
+                        If CType(hChannelCat.DeviceObject, PWID.IPACTwareDeviceInt).CreateNodeFromBlob(hNode, System.Text.Encoding.UTF8.GetString(ms.ToArray)) Then
+                            PWBO.Project.GetProjectNode(strChannelId).Visible = m_ChannelVisible
+                        End If
+                    End If
+                Next
+            End If
+
+            TraceOut()
+        Catch ex As Exception
+            ShowExeption(ex)
+        End Try
+    End Sub
+#End Region
+
+End Class
