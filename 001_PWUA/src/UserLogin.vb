@@ -79,7 +79,7 @@ Public Class clsPWUA
 #End Region
 
 #Region "PACTware IKomponent"
-    Function Initialise(ByVal kernel As PWID.IPACTwareKernel) As Boolean
+    Function Initialise(ByVal kernel As PWID.IPACTwareKernel) As Boolean Implements PWID.IPACTwareUserAuthentication.Initialise
         Dim i As Integer
         Dim nr As Integer
         Dim temp As String
@@ -135,7 +135,7 @@ Public Class clsPWUA
         Return RetVal
     End Function
 
-    Sub Terminate()
+    Sub Terminate() Implements PWID.IPACTwareUserAuthentication.Terminate
         Try
             TraceIn()
             PWBO = Nothing
@@ -156,7 +156,7 @@ Public Class clsPWUA
     ''' <summary>
     ''' Needs Initialise to have run, because Terminate clears MainLanguage.
     ''' </summary>
-    Property Language() As Integer
+    Property Language() As Integer Implements PWID.IPACTwareUserAuthentication.Language
         Get
             Return MainLanguage.SelectedLCID
         End Get
@@ -168,8 +168,8 @@ Public Class clsPWUA
 #End Region
 
 #Region "PACTware IUserAuthentication"
-    Function Login(ByRef name As String, ByVal password As String, ByVal connect As String) As PWID.PACTwareEnumUserRole
-        Dim userRole As PWID.PACTwareEnumUserinterfaceType = PWID.PACTwareEnumUserinterfaceType.puiDialog
+    Function Login(ByRef name As String, ByVal password As String, ByVal connect As String) As PWID.PACTwareEnumUserRole Implements PWID.IPACTwareUserAuthentication.Login
+        Dim userRole As PWID.PACTwareEnumUserRole = PWID.PACTwareEnumUserRole.pcrNone
         Try
             TraceIn()
 
@@ -185,7 +185,7 @@ Public Class clsPWUA
         End Try
         Return userRole
     End Function
-    Public ReadOnly Property UserName() As String
+    Public ReadOnly Property UserName() As String Implements PWID.IPACTwareUserAuthentication.UserName
         Get
             Dim RetVal As String = ""
             Dim temp As String = TypeName(Me)

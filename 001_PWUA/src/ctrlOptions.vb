@@ -78,6 +78,34 @@ Public Class ctrlOptions
         Me.m_PWWindow.Unload()
     End Sub
 
+    ''' <summary>
+    ''' Speichert die Verfügbarkeit der Rollen 0 bis 3 ("1"/"0" je Rolle in UserAvail) und jedes
+    ''' geänderte Passwort verschlüsselt in Password0 bis Password4; "" heißt unverändert.
+    ''' </summary>
+    Private Sub btOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Dim strAvail As String = ""
+        Dim U As Short
+        Try
+            TraceIn()
+            For U = 0 To 3
+                strAvail = strAvail & GetCheckbox(GetCheckboxObj(Controls, "chkUser", U), "1", "0")
+                Me.m_Source(U) = GetCheckbox(GetCheckboxObj(Controls, "chkUser", U), True, False)
+            Next
+            SetRegValue(Registry.LocalMachine, "Software\PACTware\PACTware 3.0\", "Users", "UserAvail", strAvail)
+
+            For U = 0 To 4
+                If Me.m_Passwords(U) <> "" Then
+                    SetRegValue(Registry.LocalMachine, "Software\PACTware\PACTware 3.0\", "Users", "Password" & Trim(Str(U)), Encrypt(Me.m_Passwords(U)))
+                End If
+            Next
+
+            Me.m_PWWindow.Unload()
+            TraceOut()
+        Catch ex As Exception
+            ShowExeption(ex)
+        End Try
+    End Sub
+
     Private Sub ctrlUserLogin_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim cntUser As CheckBox
         Dim nTry As Boolean = True
