@@ -104,7 +104,7 @@ Public Class clsAddin
         End Get
     End Property
 
-    Public Function GetMenu(ByVal typ As PWID.PACTwareEnumMenuTyp, ByVal node As PWID.IPACTwareProjectNode) As PWID.IPACTwareMenu Implements PWID.IPACTwareControlInformation.GetMenu
+    Public Function GetMenu(ByVal typ As PWID.PACTwareEnumMenuTyp, ByVal node As PWID.IPACTwareProjectNode) As PWID.IPACTwareMenu Implements PWID.IPACTwareAddinKernel.GetMenu
         Dim pomenu As clsMenu
         Dim poitem As clsMenuItem
 
@@ -127,7 +127,7 @@ Public Class clsAddin
         End Try
     End Function
 
-    Public Function Initialise(ByVal kernel As PWID.IPACTwareUIKernel) As Boolean Implements PWID.IPACTwareControlInformation.Initialise
+    Public Function Initialise(ByVal kernel As PWID.IPACTwareUIKernel) As Boolean Implements PWID.IPACTwareAddinKernel.Initialise
         Dim blnRet As Boolean
 
         blnRet = False
@@ -158,7 +158,7 @@ Public Class clsAddin
         Initialise = blnRet
     End Function
 
-    Public Function Unload() As Boolean Implements PWID.IPACTwareControlInformation.Unload
+    Public Function Unload() As Boolean Implements PWID.IPACTwareAddinKernel.Unload
         Dim blnRet As Boolean
         Dim strRet As String
         Dim poWindow As PWID.IPACTwareWindow
@@ -221,7 +221,7 @@ Public Class clsAddin
     End Property
 #End Region
 #Region "Start and Terminate Application"
-    Public Function StartApplication(ByVal typ As PWID.PACTwareEnumUserinterfaceType, ByVal typinfo As String) As String Implements PWID.IPACTwareControlInformation.StartApplication
+    Public Function StartApplication(ByVal typ As PWID.PACTwareEnumUserinterfaceType, ByVal typinfo As String) As String Implements PWID.IPACTwareAddinKernel.StartApplication
         Dim strRet As String
         Dim poWindow As PWID.IPACTwareWindow
 
@@ -254,7 +254,7 @@ Public Class clsAddin
         StartApplication = strRet
     End Function
 
-    Public Function TerminateApplication(ByVal refid As String) As Boolean Implements PWID.IPACTwareControlInformation.TerminateApplication
+    Public Function TerminateApplication(ByVal refid As String) As Boolean Implements PWID.IPACTwareAddinKernel.TerminateApplication
         Dim blnRet As Boolean
 
         blnRet = False

@@ -297,7 +297,7 @@ Public Class ctrlMonitor
         ftarget = FreeFile()
         FileOpen(ftarget, fileName, OpenMode.Output)
         content = Replace(rtfComm.Text, vbCrLf, vbLf)
-        content = Replace(rtfComm.Text, vbLf, vbCrLf)
+        content = Replace(content, vbLf, vbCrLf)
         PrintLine(ftarget, content)
 
         FileClose(ftarget)

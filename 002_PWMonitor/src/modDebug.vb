@@ -8,7 +8,6 @@ Module modDebug
     Private m_DebugClass As PWUtil.clsDebug
 
 
-    Private Declare Auto Function FindWindow Lib "user32" (ByVal lpClassName As Int32, ByVal lpWindowName As String) As Int32
 
     Private m_TracObj As Object = Nothing
     Private m_Initialized As Boolean = False
@@ -24,13 +23,14 @@ Module modDebug
         m_Name = PWUtil.clsStringUtil.NextString(m_Name, ",", "", False)
 
         m_DebugClass = New PWUtil.clsDebug
+        m_Initialized = True
 
         Dim pClass As Int32 = 0
         Dim CheckStr As String = "SELBERO Debug Tracer"
 
         ' The trace object is created only while a window with this title exists; otherwise
         ' messages go to the logbook only.
-        Dim hwnd As Int32 = FindWindow(pClass, CheckStr)
+        Dim hwnd As Int32 = 0 'FindWindow (user32) gibt es hier nicht, also kein Tracer-Fenster
         If hwnd = 0 Then Return
 
         Try '--- Debug Trace Object

@@ -12,7 +12,6 @@ Friend Module modDebug
 
     Private m_Name As String
     Private m_DebugClass As clsDebug
-    Private Declare Auto Function FindWindow Lib "user32" (ByVal lpClassName As Integer, ByVal lpWindowName As String) As Integer
     Private m_TracObj As Object = Nothing
 
     Private m_Initialized As Boolean = False
@@ -29,9 +28,10 @@ Friend Module modDebug
         m_Name = clsStringUtil.NextString(m_Name, ",")
 
         m_DebugClass = New clsDebug
+        m_Initialized = True
 
         ' The tracer object is created only while a window with this title exists.
-        ret = FindWindow(CType(0, Integer), "SELBERO Debug Tracer")
+        ret = 0 'FindWindow (user32) gibt es hier nicht, also kein Tracer-Fenster
         If ret = 0 Then Exit Sub
 
         Try
