@@ -444,7 +444,7 @@ Public Class ctrlProject
                     ' A failed tree removal is ignored, so the node's event sink is still
                     ' detached. The node's subtree is removed with it.
                     Try
-                        Me.treeProject.Nodes.Remove(node)
+                        node.Remove()
                     Catch
                     End Try
                 End If
@@ -895,7 +895,7 @@ Public Class ctrlProject
 
                     If treenod Is Nothing = False Then
                         If IsValidParent(catalogobj, m_PWBO.Project.GetProjectNode(treenod.Tag)) Then
-                            effect = DragDropEffects.Link
+                            effect = DragDropEffects.Move
                         End If
                     End If
                 End If
@@ -1048,7 +1048,7 @@ Public Class ctrlProject
                     If node IsNot Nothing Then
                         ' The project node id is the drag data, as text. Dragging the host PC
                         ' node sends "".
-                        Me.treeProject.DoDragDrop(node.Tag, DragDropEffects.Link)
+                        Me.treeProject.DoDragDrop(node.Tag, DragDropEffects.Move)
                     End If
                 End If
             End If

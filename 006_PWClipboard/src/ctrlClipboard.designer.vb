@@ -15,7 +15,7 @@ Partial Class ctrlClipboard
 
 
     Friend WithEvents imgTree As System.Windows.Forms.ImageList
-    Friend WithEvents treeProject As PWClipboard.ctrlTreeView
+    Friend WithEvents treeProject As PWUtil.ctrlTreeView
     Friend WithEvents panelBottom As System.Windows.Forms.Panel
     Friend WithEvents panelLeft As System.Windows.Forms.Panel
     Friend WithEvents btPaste As System.Windows.Forms.Button
@@ -32,7 +32,7 @@ Partial Class ctrlClipboard
         Me.components = New System.ComponentModel.Container
         Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(ctrlClipboard))
         Me.imgTree = New System.Windows.Forms.ImageList(Me.components)
-        Me.treeProject = New PWClipboard.ctrlTreeView
+        Me.treeProject = New PWUtil.ctrlTreeView
         Me.panelBottom = New System.Windows.Forms.Panel
         Me.panelLeft = New System.Windows.Forms.Panel
         Me.btPaste = New System.Windows.Forms.Button

@@ -328,7 +328,7 @@ Public Class ctrlDeviceCatalogue
                             ' entries before it are not counted.
                             For j = i To pwcat.Count
                                 pwcatnode = pwcat.Item(j)
-                                If pwcatnode.Vendor = sk Then
+                                If pwcatnode.Vendor = sk And Not pwcatnode.PrivateNode And ((pwcatnode.Visible) Or bshow) Then
                                     colsub.Add(pwcatnode.Group, pwcatnode.Group)
 
                                     colprot = New PWUtil.clsCollection
@@ -451,7 +451,7 @@ Public Class ctrlDeviceCatalogue
                                 Exit For
                             End If
                         Next
-                        If bfound Then
+                        If bfound And Not pwcatnode.PrivateNode And ((pwcatnode.Visible) Or bshow) Then
                             If pwcatnode.SupportedProtocols.Count > 0 Then
                                 Igate = Igate + 1
                             Else
@@ -459,7 +459,7 @@ Public Class ctrlDeviceCatalogue
                             End If
                         End If
 
-                        If pwcatnode.RequiredProtocols.Count = 0 Or Not bfound Then
+                        If (pwcatnode.RequiredProtocols.Count = 0 Or Not bfound) And Not pwcatnode.PrivateNode And ((pwcatnode.Visible) Or bshow) Then
                             For k = 1 To pwcatnode.SupportedProtocols.Count
                                 If pro.Id = pwcatnode.SupportedProtocols.Item(k).Id Then
 
@@ -546,7 +546,7 @@ Public Class ctrlDeviceCatalogue
                             Igate = 0
                             For j = i To pwcat.Count
                                 pwcatnode = pwcat.Item(j)
-                                If pwcatnode.Group = skid Then
+                                If pwcatnode.Group = skid And Not pwcatnode.PrivateNode And ((pwcatnode.Visible) Or bshow) Then
                                     If pwcatnode.RequiredProtocols.Count > 0 Then
                                         If pwcatnode.SupportedProtocols.Count > 0 Then
                                             Igate = Igate + 1
@@ -803,9 +803,9 @@ Public Class ctrlDeviceCatalogue
         m_PWBO = m_Source.PWPOUiKernel.PACTwareKernel
         m_Language = New clsControlLanguageHelper(m_Source.MainLanguage, Me, ToolTip)
         m_CatalogueRefreshed = False
-        ' Only the strings are loaded here. The trees are first built by the catalogue scan event,
-        ' a language change or the hidden-devices check box.
-        SetLanguage(False)
+        ' The kernel has loaded the catalogue before any view opens, so the trees are built here
+        ' from it; a catalogue scan, a language change or the hidden-devices check box rebuild them.
+        SetLanguage()
 
         CType(m_PWBO, PWID.IPACTwareAction).AddEventSink(Me)
         m_PWBO.AddEventSink(Me)
@@ -847,7 +847,7 @@ Public Class ctrlDeviceCatalogue
             Try
                 modDebug.TraceIn()
 
-                m_Source.MainLanguage.SetLanguageLcid(Value)
+                m_Source.MainLanguage.SetLanguageLcid(Value, False)
                 SetLanguage()
 
                 modDebug.TraceOut()
@@ -864,7 +864,7 @@ Public Class ctrlDeviceCatalogue
 #Region " IPACTwareControlEvents "
 
     Dim m_inprogress As Boolean
-    Public Sub OnSelectCatalogueNode(ByVal catnode As PWID.IPACTwareCatalogueNode)
+    Public Sub OnSelectCatalogueNode(ByVal catnode As PWID.IPACTwareCatalogueNode) Implements PWID.IPACTwareKernelEvents.OnSelectCatalogueNode
         Dim itm As System.Windows.Forms.ListViewItem
         Dim nod As System.Windows.Forms.TreeNode
 
@@ -922,7 +922,7 @@ Public Class ctrlDeviceCatalogue
 
     End Sub
 
-    Public Sub OnSelectProjectNode(ByVal node As PWID.IPACTwareProjectNode)
+    Public Sub OnSelectProjectNode(ByVal node As PWID.IPACTwareProjectNode) Implements PWID.IPACTwareKernelEvents.OnSelectProjectNode
         Try
             modDebug.TraceIn()
 
@@ -934,7 +934,7 @@ Public Class ctrlDeviceCatalogue
         End Try
     End Sub
 
-    Public Sub OnSelectClipboardNode(ByVal node As PWID.IPACTwareProjectNode)
+    Public Sub OnSelectClipboardNode(ByVal node As PWID.IPACTwareProjectNode) Implements PWID.IPACTwareKernelEvents.OnSelectClipboardNode
         Try
             modDebug.TraceIn()
 
