@@ -159,11 +159,16 @@ Public Class clsWindow
         End If
     End Sub
 
+    ''' <summary>
+    ''' A modal dialog finishes when ShowDialog returns: a button with a DialogResult may close it
+    ''' before its own Click handler has run.
+    ''' </summary>
     Private Sub Container_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs)
-        Call Closed()
+        If Not CType(m_Container, Form).Modal Then Call Closed()
     End Sub
 
-    Private Sub Closed()
+    Friend Sub Closed()
+        If m_Closed Then Exit Sub
         Try
             TraceIn()
             m_Closed = True

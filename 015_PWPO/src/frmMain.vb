@@ -69,6 +69,11 @@ Public Class frmMain
                 End If
                 Call BuildViewMenu()
                 Call BuildHelpMenu()
+                If m_Kernel.UserRole = PACTwareEnumUserRole.pcrAdministrator Then
+                    Dim mnuExtras As New ToolStripMenuItem("E&xtras")
+                    mnuExtras.DropDownItems.Add("&Benutzerverwaltung...", Nothing, Sub() ShowModalWindow(CType(m_Kernel.UserAuthentication, IPACTwareDescriptor), PACTwareEnumUserinterfaceType.puiForm, ""))
+                    m_Menu.Items.Insert(2, mnuExtras)
+                End If
                 blnRet = True
             Else
                 m_Kernel = Nothing
@@ -219,7 +224,7 @@ Public Class frmMain
     Public Function ShowProgressWindow(ByVal sink As IPACTwareWindowEvents, ByVal title As String) As String Implements IPACTwareUIKernel.ShowProgressWindow
         Dim wnd As New clsWindow(Me, sink, title)
         m_Windows.Add(wnd, wnd.id)
-        Call ShowModal(CType(wnd.Container, Form))
+        Call ShowModal(wnd)
         Return wnd.id
     End Function
 
@@ -272,7 +277,7 @@ Public Class frmMain
                         wnd.Caption = CType(srcobj, IPACTwareInfomation).Name
                     End If
                     If modal Then
-                        Call ShowModal(CType(wnd.Container, Form))
+                        Call ShowModal(wnd)
                     Else
                         m_Tabs.TabPages.Add(CType(wnd.Container, TabPage))
                         m_Tabs.SelectedTab = CType(wnd.Container, TabPage)
@@ -288,12 +293,14 @@ Public Class frmMain
         Return strRet
     End Function
 
-    Private Sub ShowModal(ByVal frm As Form)
+    Private Sub ShowModal(ByVal wnd As clsWindow)
+        Dim frm As Form = CType(wnd.Container, Form)
         If Me.Visible Then
             frm.ShowDialog(Me)
         Else
             frm.ShowDialog()
         End If
+        wnd.Closed()
     End Sub
 
     Friend Sub RemoveWindow(ByVal wnd As clsWindow)
