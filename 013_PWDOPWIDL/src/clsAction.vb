@@ -92,8 +92,8 @@ Public Class clsAction
         cataloguepath = actiondata.Id
         cataloguenode = actiondata.CatalogueNode
 
-        changedate = CDate(PWUtil.modResXml.GetEntry(actiondata.ResXml, "CreationDate", Now))
-        creationdate = CDate(PWUtil.modResXml.GetEntry(actiondata.ResXml, "ChangeDate", Now))
+        changedate = CDate(PWUtil.modResXml.GetEntry(actiondata.ResXml, "ChangeDate", Now))
+        creationdate = CDate(PWUtil.modResXml.GetEntry(actiondata.ResXml, "CreationDate", Now))
         dtmcomment = CStr(PWUtil.modResXml.GetEntry(actiondata.ResXml, "Comment", ""))
 
         configdtm = CreateObject(cataloguenode.Classname)
@@ -316,8 +316,8 @@ errh:
 
                 If Not actiondata.ResXml Is Nothing Then
 
-                    changedate = CDate(PWUtil.modResXml.GetEntry(actiondata.ResXml, "CreationDate", Now))
-                    creationdate = CDate(PWUtil.modResXml.GetEntry(actiondata.ResXml, "ChangeDate", Now))
+                    changedate = CDate(PWUtil.modResXml.GetEntry(actiondata.ResXml, "ChangeDate", Now))
+                    creationdate = CDate(PWUtil.modResXml.GetEntry(actiondata.ResXml, "CreationDate", Now))
                     dtmcomment = CStr(PWUtil.modResXml.GetEntry(actiondata.ResXml, "Comment", ""))
 
                     parameters = .Parameter
@@ -477,9 +477,9 @@ errh:
                 Next
 
                 projectnodes = node.Childs
-                ' The node's Childs are indexed from 0 here. Each child is deleted through a
+                ' The node's Childs are 1-based and walked from the end. Each child is deleted through a
                 ' nested DeleteNode, which removes its own children first.
-                For i = projectnodes.Count - 1 To 0 Step -1
+                For i = projectnodes.Count To 1 Step -1
                     projectnode = projectnodes.Item(i)
                     tmpdeleteaction = New clsActionData(clsActionData.PWIDL_ACTION_ITEM.ID_DELETE_NODE, Nothing, Nothing, Nothing, projectnode, "", Nothing)
                     Call DeleteNode(action, tmpdeleteaction)

@@ -371,7 +371,7 @@ Public Class clsCatalogueNode
 
 #Region " IPACTwareControlInformation "
     Public ReadOnly Property Changed() As Boolean _
-        Implements IPACTwareControlInformation.Changed
+        Implements IPACTwarePersistentData.Changed
         Get
             Changed = m_Changed
         End Get
@@ -382,7 +382,7 @@ Public Class clsCatalogueNode
     ''' m_Changed keeps its value.
     ''' </summary>
     Public Function GetData() As String _
-        Implements IPACTwareControlInformation.GetData
+        Implements IPACTwarePersistentData.GetData
         GetData = ""
         Try
             TraceIn()
@@ -453,7 +453,7 @@ Public Class clsCatalogueNode
     ''' True and Vendor "&lt;UNKNOWN&gt;".
     ''' </summary>
     Public Sub SetData(ByVal data As String) _
-    Implements IPACTwareControlInformation.SetData
+    Implements IPACTwarePersistentData.SetData
         Try
             TraceIn()
             TraceOut(Nothing)
@@ -532,7 +532,7 @@ Public Class clsCatalogueNode
     ''' Always returns True unless tracing throws.
     ''' </summary>
     Public Function LockData() As Boolean _
-        Implements IPACTwareControlInformation.LockData
+        Implements IPACTwarePersistentData.LockData
         LockData = False
         Try
             TraceIn()
@@ -543,13 +543,13 @@ Public Class clsCatalogueNode
         End Try
     End Function
     Public ReadOnly Property ParentNode() As IPACTwareDescriptor _
-        Implements IPACTwareControlInformation.ParentNode
+        Implements IPACTwarePersistentData.ParentNode
         Get
             Return CType(PWDO, IPACTwareDescriptor)
         End Get
     End Property
     Public Function UnlockData() As Boolean _
-        Implements IPACTwareControlInformation.UnlockData
+        Implements IPACTwarePersistentData.UnlockData
         Try
             TraceIn()
             TraceOut(Nothing)

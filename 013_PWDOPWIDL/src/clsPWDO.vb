@@ -85,6 +85,12 @@ Public Class clsPWDO
                     cass = CStr(clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine _
                     , "Software\PACTware Edition 2\Components", cassname, "", ""))
                     modGlobalVariables.PWBOLog.Add(modGlobalVariables.PWDO, PACTwareEnumLogTyp.LOG_INFO, " CASS: " & cass)
+                    ' Ohne Klassennamen bleiben keine Werte des vorigen Treibers stehen
+                    DescriptionField = "000" & cassname & "|"
+                    LangCode = "000|"
+                    NICFile = cassname
+                    VorKey = 0
+                    mainNodeImage = Nothing
                     If cass <> "" Then
                         Try
                             axSalve = CType(CreateObject(cass), WelraTo.PACTwareConfigDTM)
@@ -329,7 +335,7 @@ Public Class clsPWDO
         modGlobalVariables.MenuTrendStr = modGlobalVariables.MainLanguage.GetString(strClass, "MenuTrend", "&Trend")
         modGlobalVariables.MenuSimulateStr = modGlobalVariables.MainLanguage.GetString(strClass, "MenuSimulate", "&Simulation")
         modGlobalVariables.MenuServiceStr = modGlobalVariables.MainLanguage.GetString(strClass, "MenuService", "Ser&vice")
-        modGlobalVariables.MenuSetValueStr = modGlobalVariables.MainLanguage.GetString(strClass, "MenuService", "&Sollwert")
+        modGlobalVariables.MenuSetValueStr = modGlobalVariables.MainLanguage.GetString(strClass, "MenuSetValue", "&Sollwert")
         modGlobalVariables.MenuAnalyseStr = modGlobalVariables.MainLanguage.GetString(strClass, "MenuAnalyse", "&Gerätestruktur Upload")
 
         If PWBO.Project Is Nothing = False Then
@@ -348,8 +354,7 @@ Public Class clsPWDO
     Friend Sub AddObjGarbagePtr(ByVal obj As Object)
         Dim sec As IntPtr
         Try
-            sec = System.Runtime.InteropServices.Marshal.GetIUnknownForObject(obj)
-            m_ObjPtrCol.Add(sec, Nothing, Nothing, Nothing)
+            ' Verwaltete Treiber gibt der Garbage Collector frei; es bleibt kein Zeiger zu sammeln
         Catch
         End Try
     End Sub
@@ -608,7 +613,7 @@ Public Class clsPWDO
 #End Region
 
 #Region "Create Catalogue Node "
-    Public Function CreateCatalogueNodeFromBlob(ByVal data As String) As PWID.IPACTwareCatalogueNode
+    Public Function CreateCatalogueNodeFromBlob(ByVal data As String) As PWID.IPACTwareCatalogueNode Implements IPACTwareDeviceInt.CreateCatalogueNodeFromBlob
         Dim bRet As PWID.IPACTwareCatalogueNode = Nothing
         Try
             TraceIn()
@@ -624,7 +629,7 @@ Public Class clsPWDO
         Return (bRet)
     End Function
     Public Function CreateNodeFromBlob(ByVal parentnode As PWID.IPACTwareDescriptor _
-                                     , ByVal data As String) As Boolean
+                                     , ByVal data As String) As Boolean Implements IPACTwareDeviceInt.CreateNodeFromBlob
         Dim bRet As Boolean = False
         Try
             TraceIn()
@@ -682,17 +687,43 @@ Public Class clsPWDO
                     If pwctd.Nicname = Nicname Then
                         If CType(pwctd, IPACTwareCatalogueNode).Vendor = Vendor Then
                             Dim act As clsActionData = New clsActionData(clsActionData.PWIDL_ACTION_ITEM.ID_CREATE_NODE_FROMBLOB, parentnode, pwctd, Nothing, Nothing, NodeId, Reader)
-                            bRet = CStr(m_Action.AddAction(act))
+                            If m_Action.AddAction(act) Then bRet = NodeId
                         End If
                     End If
                 End If
             Next i
-            bRet = NodeId
             TraceOut(Nothing)
         Catch ex As Exception
             ShowExeption(ex)
         End Try
         Return (bRet)
+    End Function
+#End Region
+
+#Region "Device menu"
+    ''' <summary>
+    ''' Die Einträge des Gerätemenüs eines Knotens, nach den Typen, die sein Treiber anbietet (DTMType).
+    ''' Ein Eintrag öffnet über ShowWindow(DeviceObject, UiTyp, UiTypInfo) ctrlParameter oder ctrlProperties.
+    ''' </summary>
+    Public Function GetMenu(ByVal node As PWID.IPACTwareProjectNode) As PWID.IPACTwareMenu
+        Dim mnuRet As New clsMenu
+        Dim arrMask() As Integer = {1, 64, 16, 2, 256, 32, 128}
+        Dim arrCaption() As String = {MenuParameterStr, MenuOnlineStr, MenuMeasurementStr, MenuDiagnosisStr, MenuTrendStr, MenuSimulateStr, MenuServiceStr}
+        Dim lngType As Long
+        Dim i As Integer
+        Try
+            TraceIn()
+            lngType = CType(node.CatalogueObject, clsCatalogueNode).DtmType
+            For i = 0 To UBound(arrMask)
+                If (lngType And arrMask(i)) <> 0 Then
+                    mnuRet.Add(New clsMenuItem(arrCaption(i), False, True, Nothing, Nothing, IIf(i = 0, PACTwareEnumUserinterfaceType.PWUserInterface_Properties, PACTwareEnumUserinterfaceType.UT_CONTROL_DTM_SPECIFIC), CStr(arrMask(i))))
+                End If
+            Next
+            TraceOut(Nothing)
+        Catch ex As Exception
+            ShowExeption(ex)
+        End Try
+        Return mnuRet
     End Function
 #End Region
 

@@ -9,14 +9,14 @@ Public Class clsProtocolCollection
     Private m_ProtocolCol As New Collection
 
 
-    Friend Sub Add(ByVal item As IPACTwareProtocol)
+    Friend Sub Add(ByVal item As IPACTwareProtocol) Implements IPACTwareProtocolCollection.Add
         Dim IPACTDesc As IPACTwareDescriptor
         IPACTDesc = item
         ' The id becomes the key, so adding a second item with the same id throws.
         m_ProtocolCol.Add(item, IPACTDesc.id, Nothing, Nothing)
     End Sub
 
-    Friend Sub Remove(ByVal item As IPACTwareProtocol)
+    Friend Sub Remove(ByVal item As IPACTwareProtocol) Implements IPACTwareProtocolCollection.Remove
         Dim IPACTDesc As IPACTwareDescriptor
         IPACTDesc = item
         ' Throws if no item with this id was added.

@@ -172,5 +172,5 @@ End Enum
 Public Enum PACTwareEnumNodeChangeState
     LOADED = 0
     PWNodeChange_Changed = 1
-    NewNode = 2
+    NewNode = 1
 End Enum

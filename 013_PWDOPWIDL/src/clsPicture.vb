@@ -1,0 +1,26 @@
+Namespace Global.PACTwareHelper
+
+    ''' <summary>
+    ''' Speichert ein Bild eines Gerätetreibers (LoadResPicture, Format 1 = Icon) als Icon-Datei.
+    ''' </summary>
+    Public Interface clsPicture
+        Sub SaveOlePicture(ByVal file As String, ByVal pic As Object)
+    End Interface
+
+    Public Class clsPictureClass
+        Implements clsPicture
+
+        Public Sub SaveOlePicture(ByVal file As String, ByVal pic As Object) Implements clsPicture.SaveOlePicture
+            Try
+                TraceIn()
+                Using stmFile As New System.IO.FileStream(file, System.IO.FileMode.Create)
+                    System.Drawing.Icon.FromHandle(New IntPtr(CType(pic, stdole.StdPicture).Handle)).Save(stmFile)
+                End Using
+                TraceOut(Nothing)
+            Catch ex As Exception
+                ShowExeption(ex)
+            End Try
+        End Sub
+    End Class
+
+End Namespace
