@@ -75,9 +75,8 @@ Friend Class clsProjectRemoveNodeHelper
         Dim index As Long
         For index = 1 To node.Childs.Count
             Dim tchildnode As PWID.IPACTwareProjectNode = node.Childs.Item(index)
-            ' Only children that GetProjectNode does not find by id are queued and descended into.
-            ' Any other child is skipped with its whole subtree.
-            If (PWBO.Project.GetProjectNode(CType(tchildnode, PWID.IPACTwareDescriptor).id) Is Nothing) Then
+            ' Only children that GetProjectNode finds by id are queued and descended into.
+            If (PWBO.Project.GetProjectNode(CType(tchildnode, PWID.IPACTwareDescriptor).id) IsNot Nothing) Then
                 m_Col.Add(tchildnode, , 1, )
                 AddToDeleteCol(tchildnode)
             End If

@@ -69,10 +69,13 @@ Public Class frmMain
                 End If
                 Call BuildViewMenu()
                 Call BuildHelpMenu()
+                Dim mnuProject As New ToolStripMenuItem("&Gerät")
+                Call AddOnlineItems(mnuProject.DropDownItems, "", True)
+                m_Menu.Items.Insert(2, mnuProject)
                 If m_Kernel.UserRole = PACTwareEnumUserRole.pcrAdministrator Then
                     Dim mnuExtras As New ToolStripMenuItem("E&xtras")
                     mnuExtras.DropDownItems.Add("&Benutzerverwaltung...", Nothing, Sub() ShowModalWindow(CType(m_Kernel.UserAuthentication, IPACTwareDescriptor), PACTwareEnumUserinterfaceType.puiForm, ""))
-                    m_Menu.Items.Insert(2, mnuExtras)
+                    m_Menu.Items.Insert(3, mnuExtras)
                 End If
                 blnRet = True
             Else
@@ -232,11 +235,48 @@ Public Class frmMain
         Return CType(MsgBox(text, CType(buttons, MsgBoxStyle), title), PACTwareEnumMessageReturn)
     End Function
 
+    ''' <summary>
+    ''' The node's online entries, then the windows its device object offers for it.
+    ''' </summary>
     Public Sub ShowDeviceMenu(ByVal node As IPACTwareProjectNode) Implements IPACTwareUIKernel.ShowDeviceMenu
+        Dim mnuDevice As New ContextMenuStrip
+        Dim device As IPACTwareDescriptor
+        Dim menu As IPACTwareMenu
+        Try
+            TraceIn()
+            If Not node Is Nothing Then
+                Call AddOnlineItems(mnuDevice.Items, CType(node, IPACTwareDescriptor).id, False)
+                device = node.CatalogueObject.DeviceObject
+                menu = CObj(device).GetMenu(node)
+                mnuDevice.Items.Add(New ToolStripSeparator)
+                For i As Integer = 1 To CInt(menu.Count)
+                    Dim item As IPACTwareMenuItem = menu.Item(i)
+                    mnuDevice.Items.Add(item.Caption, Nothing, Sub() ShowWindow(device, item.UiTyp, item.UiTypInfo))
+                Next
+                mnuDevice.Show(Cursor.Position)
+            End If
+            TraceOut()
+        Catch ex As Exception
+            ShowExeption(ex)
+        End Try
     End Sub
 
+    ''' <summary>
+    ''' Connect, disconnect, upload and download of one node (or, for id "", of the whole project)
+    ''' through the kernel.
+    ''' </summary>
+    Private Sub AddOnlineItems(ByVal items As ToolStripItemCollection, ByVal id As String, ByVal childs As Boolean)
+        items.Add("&Verbindung aufbauen", Nothing, Sub() m_Kernel.Project.ConnectNode(id, childs))
+        items.Add("Verbindung &trennen", Nothing, Sub() m_Kernel.Project.DisconnectNode(id))
+        items.Add("&Laden vom Gerät", Nothing, Sub() m_Kernel.Project.UploadNode(id, childs))
+        items.Add("&Speichern ins Gerät", Nothing, Sub() m_Kernel.Project.DownloadNode(id, childs))
+    End Sub
+
+    ''' <summary>
+    ''' Opens the node's window of typ, which its device object names.
+    ''' </summary>
     Public Function DoProjectNodeAction(ByVal node As IPACTwareProjectNode, ByVal typ As PACTwareEnumUserinterfaceType, ByVal typinfo As String) As Boolean Implements IPACTwareUIKernelAction.DoProjectNodeAction
-        Return False
+        Return ShowWindow(node.CatalogueObject.DeviceObject, typ, typinfo) <> ""
     End Function
 
     ''' <summary>
@@ -252,9 +292,9 @@ Public Class frmMain
             TraceIn()
             strProgId = CType(srcobj, IPACTwareControlInformation).GetUserInterfaceProgId(typ, typinfo)
             If strProgId <> "" And Not modal Then
-                ' A view that is open already comes to the front.
+                ' An add-in's view that is open already comes to the front.
                 For Each wnd In m_Windows
-                    If wnd.Source Is srcobj And wnd.TypInfo = typinfo And TypeOf wnd.Container Is TabPage Then
+                    If TypeOf srcobj Is IPACTwareAddinKernel And wnd.Source Is srcobj And wnd.TypInfo = typinfo And TypeOf wnd.Container Is TabPage Then
                         m_Tabs.SelectedTab = CType(wnd.Container, TabPage)
                         Return wnd.id
                     End If
