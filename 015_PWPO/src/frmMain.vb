@@ -301,11 +301,7 @@ Public Class frmMain
                 Next
             End If
             If strProgId <> "" Then
-                For Each t As Type In srcobj.GetType.Assembly.GetTypes
-                    If String.Compare(t.Name, strProgId, True) = 0 And GetType(Control).IsAssignableFrom(t) Then
-                        ctrl = CType(Activator.CreateInstance(t), Control)
-                    End If
-                Next
+                ctrl = CreateControl(srcobj.GetType, strProgId)
                 If ctrl Is Nothing Then ctrl = CType(CreateObject(strProgId), Control)
                 wnd = New clsWindow(Me, ctrl, Not modal)
                 wnd.Source = srcobj
@@ -331,6 +327,22 @@ Public Class frmMain
             ShowExeption(ex)
         End Try
         Return strRet
+    End Function
+
+    ''' <summary>
+    ''' The control class named progid in the assembly of srcobj's class, else of its base classes
+    ''' (so a part may name its own control, or PWUtil's).
+    ''' </summary>
+    Private Function CreateControl(ByVal srctype As Type, ByVal progid As String) As Control
+        While Not srctype Is Nothing
+            For Each t As Type In srctype.Assembly.GetTypes
+                If String.Compare(t.Name, progid, True) = 0 And GetType(Control).IsAssignableFrom(t) Then
+                    Return CType(Activator.CreateInstance(t), Control)
+                End If
+            Next
+            srctype = srctype.BaseType
+        End While
+        Return Nothing
     End Function
 
     Private Sub ShowModal(ByVal wnd As clsWindow)

@@ -6,11 +6,10 @@ Public Class PWUtilTests
 
     <Fact>
     Public Sub LanguageFallsBackToBuiltInAndReadsFile()
-        Dim key As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\PACTware\PACTware 3.0")
-        Dim strOld As String = CStr(key.GetValue("PATH", ""))
+        Dim strOld As String = CStr(clsRegistry.GetRegValue(Registry.LocalMachine, "Software\PACTware\PACTware 3.0", "", "PATH", ""))
         Dim strPath As String = NewTempFolder()
         Try
-            key.SetValue("PATH", strPath & "/")
+            clsRegistry.SetRegValue(Registry.LocalMachine, "Software\PACTware\PACTware 3.0", "", "PATH", strPath & "/")
             Dim lang As New clsLanguage(New clsPACTware, "TESTLNG", "", "GER", "Deutsch", 1031)
             Assert.Equal(1, lang.LanguageCount)
             Assert.Equal("Vorgabe", lang.GetString("Sect", "Key", "Vorgabe"))
@@ -23,7 +22,7 @@ Public Class PWUtilTests
             Assert.Equal("Text", lang.GetString("Sect", "Key", "Vorgabe"))
             Assert.Equal("Vorgabe", lang.GetString("Sect", "Missing", "Vorgabe"))
         Finally
-            key.SetValue("PATH", strOld)
+            clsRegistry.SetRegValue(Registry.LocalMachine, "Software\PACTware\PACTware 3.0", "", "PATH", strOld)
         End Try
     End Sub
 

@@ -1,5 +1,8 @@
+Imports PWID
+
 ''' <summary>
-''' Names the add-in for PUITAbout: its name, version and company; OK closes the window.
+''' Names an object for PUITAbout, from its IPACTwareInfomation: name, version and company; OK
+''' closes the window. Add-ins and catalogue nodes answer "ctrlAbout" for it.
 ''' </summary>
 Public Class ctrlAbout
     Inherits ctrlPWBase
@@ -27,7 +30,7 @@ Public Class ctrlAbout
             m_PWEvent = eventsink
             m_PWWindow = CType(eventsink, IPACTwareWindow)
             poInfo = CType(srcobj, IPACTwareInfomation)
-            m_PWWindow.Caption = CType(srcobj, clsAddin).MainLanguage.GetString(TypeName(Me), TypeName(Me), "Info")
+            m_PWWindow.Caption = poInfo.Name
             lblInfo.Text = poInfo.Name & vbCrLf & "Version " & poInfo.version & vbCrLf & poInfo.Company
             blnRet = True
             Call TraceOut()
