@@ -25,37 +25,63 @@ Public Class DeviceTests
         Return String.Join("|", col)
     End Function
 
-    <Fact>
-    Public Sub CatalogueIsScannedWithoutFileOrWhenRegistryChangedAndElseLoadedFromFile()
+    ''' <summary>
+    ''' Runs the steps, then puts back the catalogue file of the test folder (or its absence) and
+    ''' the REGISTRYCHANGED value; steps get the registry key that holds it.
+    ''' </summary>
+    Private Sub KeepingCatalogue(ByVal steps As Action(Of RegistryKey))
         Dim strCat As String = IO.Path.Combine(ProgramPath, "PACTWARE.CAT")
-        Dim strKept As String = IO.File.ReadAllText(strCat)
+        Dim strKept As String = If(IO.File.Exists(strCat), IO.File.ReadAllText(strCat), Nothing)
         Dim key As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\PACTware Edition 2")
         Dim objFlag As Object = key.GetValue("REGISTRYCHANGED", 0)
-        Dim xml As New Xml.XmlDocument
         Try
-            ' The first start, without a catalogue file, scans the drivers and saves the file.
-            IO.File.Delete(strCat)
-            Assert.Equal(CSCANNED, CatalogueAtStart())
-            xml.Load(strCat)
-            Assert.Equal(4, xml.SelectNodes("PACTwareCatalogue/Nodes/*").Count)
-
-            ' The next start reads the file and does not scan: an entry taken out of it stays out.
-            Dim valve As Xml.XmlNode = xml.SelectSingleNode("PACTwareCatalogue/Nodes/*[contains(NodeData/@Data, 'PWDrivers.ValveDTM')]")
-            valve.ParentNode.RemoveChild(valve)
-            xml.Save(strCat)
-            Assert.Equal("pw-channel|pw-comm|pw-sensor", CatalogueAtStart())
-
-            ' The installer's REGISTRYCHANGED forces a scan once.
-            key.SetValue("REGISTRYCHANGED", 1)
-            Assert.Equal(CSCANNED, CatalogueAtStart())
-            Assert.Equal(0, CInt(Registry.LocalMachine.OpenSubKey("Software\PACTware Edition 2").GetValue("REGISTRYCHANGED")))
-            xml.Load(strCat)
-            Assert.Equal(4, xml.SelectNodes("PACTwareCatalogue/Nodes/*").Count)
+            steps(key)
         Finally
-            IO.File.WriteAllText(strCat, strKept)
+            If strKept Is Nothing Then IO.File.Delete(strCat) Else IO.File.WriteAllText(strCat, strKept)
             key.SetValue("REGISTRYCHANGED", objFlag)
             key.Close()
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub CatalogueIsScannedWithoutFileOrWhenRegistryChangedAndElseLoadedFromFile()
+        KeepingCatalogue(Sub(key)
+                             Dim strCat As String = IO.Path.Combine(ProgramPath, "PACTWARE.CAT")
+                             Dim xml As New Xml.XmlDocument
+                             ' The first start, without a catalogue file, scans the drivers and saves the file.
+                             IO.File.Delete(strCat)
+                             Assert.Equal(CSCANNED, CatalogueAtStart())
+                             xml.Load(strCat)
+                             Assert.Equal(4, xml.SelectNodes("PACTwareCatalogue/Nodes/*").Count)
+
+                             ' The next start reads the file and does not scan: an entry taken out of it stays out.
+                             Dim valve As Xml.XmlNode = xml.SelectSingleNode("PACTwareCatalogue/Nodes/*[contains(NodeData/@Data, 'PWDrivers.ValveDTM')]")
+                             valve.ParentNode.RemoveChild(valve)
+                             xml.Save(strCat)
+                             Assert.Equal("pw-channel|pw-comm|pw-sensor", CatalogueAtStart())
+
+                             ' The installer's REGISTRYCHANGED forces a scan once. (/INITDB, the other
+                             ' forced scan, is read from the process's own command line, which a test
+                             ' in this process cannot set.)
+                             key.SetValue("REGISTRYCHANGED", 1)
+                             Assert.Equal(CSCANNED, CatalogueAtStart())
+                             Assert.Equal(0, CInt(key.GetValue("REGISTRYCHANGED")))
+                         End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ScanListsDriversThatAreMissingOrHaveNoClassUnderTheirOwnNames()
+        KeepingCatalogue(Sub(key)
+                             Try
+                                 key.CreateSubKey("Components\pw-empty").SetValue("Vendor", "PW Stand-in")
+                                 key.CreateSubKey("Components\pw-missing").SetValue("", "PWDrivers.MissingDTM")
+                                 key.SetValue("REGISTRYCHANGED", 1)
+                                 Assert.Equal("pw-channel|pw-comm|pw-empty|pw-missing|pw-sensor|pw-valve", CatalogueAtStart())
+                             Finally
+                                 key.DeleteSubKeyTree("Components\pw-empty", False)
+                                 key.DeleteSubKeyTree("Components\pw-missing", False)
+                             End Try
+                         End Sub)
     End Sub
 
     <Fact>

@@ -140,9 +140,9 @@ Public Module modDeviceTest
     ''' target (Nothing: the host PC, or no node).
     ''' </summary>
     Public Sub Drop(ByVal tree As TreeView, ByVal target As IPACTwareDescriptor, ByVal text As String)
+        Front(tree)
         Dim nod As TreeNode = TreeNodeOf(tree, If(target Is Nothing, "", target.id))
         Dim rct As Drawing.Rectangle = If(nod Is Nothing, Drawing.Rectangle.Empty, nod.Bounds)
-        Front(tree)
         Dim pt As Drawing.Point = tree.PointToScreen(New Drawing.Point(rct.X + 2, rct.Y + rct.Height \ 2))
         Raise(tree, "OnDragDrop", New DragEventArgs(New DataObject(DataFormats.Text, text), 0, pt.X, pt.Y, DragDropEffects.Move, DragDropEffects.None))
     End Sub
