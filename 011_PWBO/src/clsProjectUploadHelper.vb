@@ -137,9 +137,10 @@ Friend Class clsProjectUploadHelper
             Else
                 retval = True
             End If
-            If retval Then
+            If retval And obj.Active Then
                 ' The sink is removed after cancelling so a late OnUpload cannot chain further
                 ' nodes. m_Cancel makes Upload return False.
+                ' The job's own end unloads the window inactive, which is no cancel.
                 If Not (m_CurrentNode Is Nothing) Then
                     CType(m_CurrentNode, PWID.IPACTwareProjectNodeInt).Cancel()
                     CType(m_CurrentNode, PWID.IPACTwareProjectNodeInt).RemoveEventSink(Me)

@@ -62,7 +62,8 @@ Public Class clsWindow
         m_Bar = New ProgressBar With {.Location = New Point(12, 34), .Size = New Size(336, 20)}
         btCancel.Text = "Abbrechen"
         btCancel.Location = New Point(273, 64)
-        AddHandler btCancel.Click, Sub() m_Cancelled = True
+        ' Abbrechen asks the events object whether the work may stop, and closes only then.
+        AddHandler btCancel.Click, Sub() m_Cancelled = Unload()
         frm.Controls.AddRange(New Control() {m_Status, m_Bar, btCancel})
         AddHandler frm.Shown, Sub() m_Events.OnLoad(Me)
         AddHandler frm.FormClosing, AddressOf Progress_FormClosing

@@ -224,7 +224,7 @@ Public Class frmMain
         Return OpenWindow(srcobj, typ, typinfo, True)
     End Function
 
-    Public Function ShowProgressWindow(ByVal sink As IPACTwareWindowEvents, ByVal title As String) As String Implements IPACTwareUIKernel.ShowProgressWindow
+    Public Overridable Function ShowProgressWindow(ByVal sink As IPACTwareWindowEvents, ByVal title As String) As String Implements IPACTwareUIKernel.ShowProgressWindow
         Dim wnd As New clsWindow(Me, sink, title)
         m_Windows.Add(wnd, wnd.id)
         Call ShowModal(wnd)
