@@ -11,10 +11,10 @@ Public Class OnlineTests
         Try
             ClickMenu(main, "Ansicht", "Projekt")
             Dim sensor As IPACTwareProjectNode = AddSensor(main)
-            Assert.False(TreeNodeOf(main, sensor).NodeFont.Bold)
+            Assert.False(ProjectTreeNode(main, sensor).NodeFont.Bold)
             ClickMenu(main, "Gerät", "Verbindung aufbauen")
             Assert.Equal(PACTwareEnumNodeOnlineState.PACTwareOnlineStateConnected, sensor.OnlineState)
-            Assert.True(TreeNodeOf(main, sensor).NodeFont.Bold)
+            Assert.True(ProjectTreeNode(main, sensor).NodeFont.Bold)
         Finally
             main.Close()
             PWDrivers.modSimulation.Devices.Clear()
@@ -47,8 +47,8 @@ Public Class OnlineTests
             ClickMenu(main, "Ansicht", "Projekt")
             Dim sensor As IPACTwareProjectNode = AddSensor(main)
             main.Kernel.Project.ConnectNode(Id(sensor), False)
-            Dim tree As TreeView = TreeNodeOf(main, sensor).TreeView
-            tree.SelectedNode = TreeNodeOf(main, sensor)
+            Dim tree As TreeView = ProjectTreeNode(main, sensor).TreeView
+            tree.SelectedNode = ProjectTreeNode(main, sensor)
             GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tree, {EventArgs.Empty})
             Dim window As Control = main.Controls.OfType(Of TabControl).First.SelectedTab.Controls(0)
             Assert.Equal("ctrlParameter", window.GetType.Name)
@@ -75,7 +75,7 @@ Public Class OnlineTests
             main.Kernel.Project.ConnectNode(Id(sensor), False)
             Assert.True(main.Kernel.Project.DisconnectNode(Id(sensor)))
             Assert.Equal(PACTwareEnumNodeOnlineState.PACTwareOnlineStateDisconnected, sensor.OnlineState)
-            Assert.False(TreeNodeOf(main, sensor).NodeFont.Bold)
+            Assert.False(ProjectTreeNode(main, sensor).NodeFont.Bold)
             Assert.Equal(PACTwareEnumNodeOnlineState.PACTwareOnlineStateConnected, sensor.Parents.Item(1).OnlineState)
         Finally
             main.Close()

@@ -24,10 +24,7 @@ Public Module modOnline
 
     ''' <summary>The first project node with this caption.</summary>
     Public Function Node(ByVal main As TestMain, ByVal caption As String) As IPACTwareProjectNode
-        For i As Integer = 1 To main.Kernel.Project.Collection.Count
-            If main.Kernel.Project.Collection.Item(i).Caption = caption Then Return main.Kernel.Project.Collection.Item(i)
-        Next
-        Return Nothing
+        Return NodesOf(main, caption).FirstOrDefault
     End Function
 
     Public Function Id(ByVal obj As Object) As String
@@ -38,18 +35,9 @@ Public Module modOnline
     ''' The project tree's entry for node, once the tree has taken in what it was told (it updates
     ''' through the message queue).
     ''' </summary>
-    Public Function TreeNodeOf(ByVal main As TestMain, ByVal node As IPACTwareProjectNode) As TreeNode
-        Application.DoEvents()
-        Return FindTag(Find(Of TreeView)(main, "treeProject").Nodes, Id(node))
-    End Function
-
-    Private Function FindTag(ByVal nodes As TreeNodeCollection, ByVal tag As String) As TreeNode
-        For Each tn As TreeNode In nodes
-            If CStr(tn.Tag) = tag Then Return tn
-            Dim inner As TreeNode = FindTag(tn.Nodes, tag)
-            If Not inner Is Nothing Then Return inner
-        Next
-        Return Nothing
+    Public Function ProjectTreeNode(ByVal main As TestMain, ByVal node As IPACTwareProjectNode) As TreeNode
+        Pump()
+        Return TreeNodeOf(Find(Of TreeView)(main, "treeProject"), Id(node))
     End Function
 
     ''' <summary>
