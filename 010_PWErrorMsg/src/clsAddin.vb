@@ -144,7 +144,8 @@ Public Class clsAddin
         Try
             Call TraceIn()
             If typ = PACTwareEnumUserinterfaceType.PUITView And typinfo = CUIERRORMESSAGE And PWBOError.ErrorCount > 0 Then
-                Call ShowError(PWBOError.ErrorItem(PWBOError.ErrorCount).Id)
+                ' The kernel keys its entries by their descriptor id, not by the entry's Id.
+                Call ShowError(CType(PWBOError.ErrorItem(PWBOError.ErrorCount), IPACTwareDescriptor).id)
             End If
             Call TraceOut()
         Catch ex As Exception

@@ -346,6 +346,8 @@ Public Class frmMain
     Friend Sub RemoveWindow(ByVal wnd As clsWindow)
         m_Windows.Remove(wnd.id)
         If TypeOf wnd.Container Is TabPage Then
+            ' Mono's TabControl throws when its last page goes while a control on it has the focus.
+            If wnd.Container.ContainsFocus Then Me.ActiveControl = m_Tabs
             m_Tabs.TabPages.Remove(CType(wnd.Container, TabPage))
             wnd.Container.Dispose()
         End If
