@@ -129,9 +129,14 @@ Public Class frmMain
                 addin.Unload()
             Next
             m_Addins = New clsCollection
-            While m_Windows.Count > 0
-                CType(m_Windows.Item(1), IPACTwareWindow).Unload()
-            End While
+            ' Each window is asked once, whether or not it goes.
+            Dim colOpen As New List(Of IPACTwareWindow)
+            For Each wnd As IPACTwareWindow In m_Windows
+                colOpen.Add(wnd)
+            Next
+            For Each wnd As IPACTwareWindow In colOpen
+                wnd.Unload()
+            Next
             m_Kernel.Project.RemoveEventSink(Me)
             m_Kernel.Terminate()
             m_Kernel = Nothing
