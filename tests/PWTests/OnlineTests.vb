@@ -49,7 +49,7 @@ Public Class OnlineTests
             main.Kernel.Project.ConnectNode(Id(sensor), False)
             Dim tree As TreeView = ProjectTreeNode(main, sensor).TreeView
             tree.SelectedNode = ProjectTreeNode(main, sensor)
-            GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tree, {EventArgs.Empty})
+            Raise(tree, "OnDoubleClick", EventArgs.Empty)
             Dim window As Control = main.Controls.OfType(Of TabControl).First.SelectedTab.Controls(0)
             Assert.Equal("ctrlParameter", window.GetType.Name)
             Dim grid As DataGridView = window.Controls.OfType(Of DataGridView).First
