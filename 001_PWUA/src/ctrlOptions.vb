@@ -79,8 +79,8 @@ Public Class ctrlOptions
     End Sub
 
     ''' <summary>
-    ''' Speichert die Verfügbarkeit der Rollen 0 bis 3 ("1"/"0" je Rolle in UserAvail) und jedes
-    ''' geänderte Passwort verschlüsselt in Password0 bis Password4; "" heißt unverändert.
+    ''' Stores which of the roles 0 to 3 are available ("1"/"0" per role in UserAvail) and each
+    ''' changed password, encrypted, in Password0 to Password4; "" means unchanged.
     ''' </summary>
     Private Sub btOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim strAvail As String = ""

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Neues Passwort einer Rolle mit Bestätigung; bei Abweichung bleibt der Dialog offen.
+''' A new password for a role, with its confirmation; if the two differ, the dialog stays open.
 ''' </summary>
 Friend Class frmUserChangePassword
     Inherits System.Windows.Forms.Form
@@ -21,7 +21,7 @@ Friend Class frmUserChangePassword
             TraceIn()
             Me.lblPassword = New Label With {.Name = "lblPassword", .Text = "Neues Passwort", .Location = New Point(8, 12), .Size = New Size(100, 16)}
             Me.lblConfirm = New Label With {.Name = "lblConfirm", .Text = "Bestätigung", .Location = New Point(8, 36), .Size = New Size(100, 16)}
-            ' Wie im Anmeldedialog höchstens acht Zeichen
+            ' At most eight characters, as in the login dialog
             Me.txtPassword = New TextBox With {.Name = "txtPassword", .MaxLength = 8, .PasswordChar = "*"c, .Location = New Point(112, 8), .Size = New Size(153, 21)}
             Me.txtConfirm = New TextBox With {.Name = "txtConfirm", .MaxLength = 8, .PasswordChar = "*"c, .Location = New Point(112, 32), .Size = New Size(153, 21)}
             Me.btOK = New Button With {.Name = "btOK", .Text = "&OK", .Location = New Point(104, 64), .Size = New Size(81, 21)}
@@ -43,8 +43,8 @@ Friend Class frmUserChangePassword
     End Sub
 
     ''' <summary>
-    ''' Zeigt den Dialog mit der Rolle als Titel; nur nach OK ist das Ergebnis True und password
-    ''' das neue Passwort.
+    ''' Shows the dialog with the role as its title; only after OK is the result True and password
+    ''' the new password.
     ''' </summary>
     Public Overloads Function ShowDialog(ByVal caption As String, ByRef password As String) As Boolean
         Try

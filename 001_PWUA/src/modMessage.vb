@@ -6,7 +6,7 @@ Module modMessage
     Public Const MSG_NO_WRITE_ACCESS As Short = 1003
 
     ''' <summary>
-    ''' Text aus der Sektion "Errors" der Sprachdatei; die deutschen Texte sind die Vorgaben.
+    ''' Text from the "Errors" section of the language file; the German texts are the defaults.
     ''' </summary>
     Public Function GetMessage(ByVal id As Short) As String
         Dim strRet As String = ""
@@ -36,7 +36,7 @@ Module modMessage
         Dim strText As String
         Try
             TraceIn()
-            ' Platzhalter "%s" zuerst füllen, dann "\n" in Zeilenumbrüche wandeln
+            ' Fill the "%s" placeholders first, then turn "\n" into line breaks
             strText = PWUtil.clsStringUtil.FillString(GetMessage(id), fstr)
             strText = PWUtil.clsStringUtil.FormatString(strText)
             enmRet = PWPOUiKernel.ShowMessageBox(Nothing, strText, MainLanguage.GetString("frmMessage", "frmMessage", "Meldung"), buttons)

@@ -30,7 +30,7 @@ Module modDebug
 
         ' The trace object is created only while a window with this title exists; otherwise
         ' messages go to the logbook only.
-        Dim hwnd As Int32 = 0 'FindWindow (user32) gibt es hier nicht, also kein Tracer-Fenster
+        Dim hwnd As Int32 = 0 'FindWindow (user32) does not exist here, so there is no tracer window
         If hwnd = 0 Then Return
 
         Try '--- Debug Trace Object

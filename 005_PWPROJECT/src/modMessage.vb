@@ -1,5 +1,5 @@
 ''' <summary>
-''' Meldungen des Projektbaums. The text is looked up under "Errors" with the id as key; "%s" in it
+''' Messages of the project tree. The text is looked up under "Errors" with the id as key; "%s" in it
 ''' is filled from fstr ("|"-separated) and "\n" becomes a line break.
 ''' </summary>
 Module modMessage
@@ -11,10 +11,10 @@ Module modMessage
             TraceIn()
             Select Case id
                 Case 501
-                    'Löschen bestätigen
+                    'Confirm delete
                     strText = "Soll das Gerät <%s> aus dem Projekt gelöscht werden?"
                 Case 502
-                    'Gerät ist online
+                    'Device is online
                     strText = "Das Gerät ist online und kann nicht gelöscht werden.\nTrennen Sie zuerst die Verbindung."
             End Select
             strText = lang.GetString("Errors", CStr(id), strText)

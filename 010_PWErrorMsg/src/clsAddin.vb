@@ -14,9 +14,9 @@ Public Class clsAddin
     Private m_MainLanguage As clsLanguage
     Private m_MenuStr As String
     Private m_NameStr As String
-    'Quellen, deren Fehlermeldungen nicht mehr angezeigt werden
+    'Sources whose error messages are no longer shown
     Private m_IgnoreCol As New Collection
-    'Nur ein Meldungsfenster zur Zeit
+    'Only one message window at a time
     Private m_Showing As Boolean
 
     Private Sub SetLanguage()

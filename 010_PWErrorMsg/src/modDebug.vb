@@ -31,7 +31,7 @@ Friend Module modDebug
         m_Initialized = True
 
         ' The tracer object is created only while a window with this title exists.
-        ret = 0 'FindWindow (user32) gibt es hier nicht, also kein Tracer-Fenster
+        ret = 0 'FindWindow (user32) does not exist here, so there is no tracer window
         If ret = 0 Then Exit Sub
 
         Try

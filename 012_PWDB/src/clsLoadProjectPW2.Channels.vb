@@ -2,11 +2,11 @@ Partial Friend Class clsLoadProjectPW2
 
 #Region "Kanalknoten anlegen"
     ''' <summary>
-    ''' Legt unter dem Kommunikationsknoten id einen Kanalknoten je Protokoll an, das sein
-    ''' Katalogeintrag unterstützt. Der Kanal ist der private Katalogeintrag desselben Herstellers,
-    ''' der dieses Protokoll verlangt; ohne solchen Eintrag entsteht kein Kanal. Ein einzelner Kanal
-    ''' wird versteckt, seine Kinder erscheinen dann direkt unter dem Kommunikationsknoten. Die
-    ''' Zeilen der Datei finden ihren Kanal über ChannelNumber als Index in Childs.
+    ''' Creates under the communication node id one channel node for each protocol its catalogue
+    ''' entry supports. The channel is the private catalogue entry of the same vendor that requires
+    ''' this protocol; without such an entry no channel is made. A single channel is hidden, and its
+    ''' children then show directly under the communication node. The rows of the file find their
+    ''' channel through ChannelNumber as an index into Childs.
     ''' </summary>
     Private Sub CreateChannelNodes(ByVal id As String)
         Dim hNode As PWID.IPACTwareProjectNode
@@ -23,13 +23,13 @@ Partial Friend Class clsLoadProjectPW2
             If Not hNode Is Nothing Then
                 hCatNode = hNode.CatalogueObject
                 hCatNodeCol = PWBO.Catalogue
-                ' Kanalknoten nur anzeigen, wenn es mehr als einen gibt
+                ' Show channel nodes only when there is more than one
                 m_ChannelVisible = hCatNode.SupportedProtocols.Count > 1
 
                 For lngChannel = 1 To hCatNode.SupportedProtocols.Count
                     hProtocol = hCatNode.SupportedProtocols.Item(lngChannel)
 
-                    ' Katalogeintrag des Kanals suchen
+                    ' Find the channel's catalogue entry
                     hChannelCat = Nothing
                     For lngCat = 1 To hCatNodeCol.Count
                         hCat = hCatNodeCol.Item(lngCat)
@@ -42,7 +42,7 @@ Partial Friend Class clsLoadProjectPW2
                     Next
 
                     If Not hChannelCat Is Nothing Then
-                        ' beschreiben Kanalknoten erzeugen
+                        ' Describe and create the channel node
                         Dim ms As New System.IO.MemoryStream
                         Dim rw As New System.Resources.ResXResourceWriter(ms)
 
@@ -56,8 +56,8 @@ Partial Friend Class clsLoadProjectPW2
                         rw.AddResource(CNODE_SINGLECHANNEL, Not m_ChannelVisible)
                         rw.AddResource(CNODE_PROTOCOLL, hProtocol.Name)
                         rw.AddResource(CNODE_PROTOCOLLID, hProtocol.Id)
-                        ' die Kanalnummer wie in der PW2-Datei: Parameter ChannelNumber, Datentyp 3
-                        ' (Int32), zum Kommunikationsknoten id
+                        ' The channel number as in the PW2 file: parameter ChannelNumber, data type 3
+                        ' (Int32), for the communication node id
                         rw.AddResource(CNODE_DATAID, id)
                         rw.AddResource(CNODE_DATA, lngChannel)
                         rw.AddResource(CNODE_PAR_NAME, "ChannelNumber")

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Die beim Suchlauf gefundenen Katalogknoten, in der Reihenfolge der Registry-Einträge.
+''' The catalogue nodes found by the scan, in the order of their registry entries.
 ''' </summary>
 Public Class clsCatalogueNodeCollection
     Inherits clsPWBase

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Ein gespeicherter Datensatz eines Katalogknotens: der Schlüssel (Descriptor-Id) und die Daten.
+''' A stored data set of a catalogue node: its key (descriptor id) and its data.
 ''' </summary>
 Public Class clsDataSet
     Private m_Key As String

@@ -1,14 +1,14 @@
 Imports WelraTo
 
 ''' <summary>
-''' Das Rückrufobjekt, das jeder Gerätetreiber als DTMEvent erhält (global PWIDLEvent). Es findet
-''' den Projektknoten des meldenden Treibers und reicht Änderungen und Protokolltexte weiter.
+''' The callback object that every device driver gets as DTMEvent (global PWIDLEvent). It finds
+''' the project node of the reporting driver and passes on changes and log texts.
 ''' </summary>
 Public Class clsPACTwareEvent
     Implements QuaneVelEvent
 
     ''' <summary>
-    ''' Der Projektknoten, der den Treiber hält, oder Nothing.
+    ''' The project node that holds the driver, or Nothing.
     ''' </summary>
     Private Function FindNode(ByVal dtm As PACTwareConfigDTM) As clsProjectNode
         Dim nodeRet As clsProjectNode = Nothing
@@ -33,7 +33,7 @@ Public Class clsPACTwareEvent
     End Function
 
     ''' <summary>
-    ''' Die Parameter des Treibers haben sich geändert: der Knoten gilt als geändert.
+    ''' The driver's parameters have changed: the node counts as changed.
     ''' </summary>
     Public Sub Change(ByVal dtm As PACTwareConfigDTM) Implements _QuaneVelEvent.Change
         Dim node As clsProjectNode
@@ -79,7 +79,7 @@ Public Class clsPACTwareEvent
     End Function
 
     ''' <summary>
-    ''' Protokolltexte des Treibers gehen ins Log des Kernels, Fehler als LOG_ERROR.
+    ''' The driver's log texts go to the kernel's log, errors as LOG_ERROR.
     ''' </summary>
     Public Sub Protocoll(ByVal dtm As PACTwareConfigDTM, ByVal typ As Integer, ByVal data As String) Implements _QuaneVelEvent.Protocoll
         Try

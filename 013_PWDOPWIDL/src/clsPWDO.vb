@@ -85,7 +85,7 @@ Public Class clsPWDO
                     cass = CStr(clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine _
                     , "Software\PACTware Edition 2\Components", cassname, "", ""))
                     modGlobalVariables.PWBOLog.Add(modGlobalVariables.PWDO, PACTwareEnumLogTyp.LOG_INFO, " CASS: " & cass)
-                    ' Ohne Klassennamen bleiben keine Werte des vorigen Treibers stehen
+                    ' An entry without a class name keeps no values of the previous driver
                     DescriptionField = "000" & cassname & "|"
                     LangCode = "000|"
                     NICFile = cassname
@@ -354,7 +354,7 @@ Public Class clsPWDO
     Friend Sub AddObjGarbagePtr(ByVal obj As Object)
         Dim sec As IntPtr
         Try
-            ' Verwaltete Treiber gibt der Garbage Collector frei; es bleibt kein Zeiger zu sammeln
+            ' The garbage collector frees managed drivers; there is no pointer left to collect
         Catch
         End Try
     End Sub
@@ -702,8 +702,8 @@ Public Class clsPWDO
 
 #Region "Device menu"
     ''' <summary>
-    ''' Die Einträge des Gerätemenüs eines Knotens, nach den Typen, die sein Treiber anbietet (DTMType).
-    ''' Ein Eintrag öffnet über ShowWindow(DeviceObject, UiTyp, UiTypInfo) ctrlParameter oder ctrlProperties.
+    ''' The device menu entries of a node, by the types its driver offers (DTMType).
+    ''' An entry opens ctrlParameter or ctrlProperties through ShowWindow(DeviceObject, UiTyp, UiTypInfo).
     ''' </summary>
     Public Function GetMenu(ByVal node As PWID.IPACTwareProjectNode) As PWID.IPACTwareMenu
         Dim mnuRet As New clsMenu

@@ -1,7 +1,7 @@
 Namespace Global.PACTwareHelper
 
     ''' <summary>
-    ''' Speichert ein Bild eines Gerätetreibers (LoadResPicture, Format 1 = Icon) als Icon-Datei.
+    ''' Saves a picture of a device driver (LoadResPicture, format 1 = icon) as an icon file.
     ''' </summary>
     Public Interface clsPicture
         Sub SaveOlePicture(ByVal file As String, ByVal pic As Object)

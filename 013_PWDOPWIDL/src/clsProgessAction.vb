@@ -27,7 +27,7 @@ Public Class clsProgessAction
     End Property
 
     ''' <summary>
-    ''' Startet das Fortschrittsfenster; True, wenn es geöffnet wurde.
+    ''' Starts the progress window; True when it was opened.
     ''' </summary>
     Public Function Start() As Boolean
         Dim blnRet As Boolean = False
@@ -42,7 +42,7 @@ Public Class clsProgessAction
     End Function
 
     ''' <summary>
-    ''' Meldet den Fortschritt; False, sobald der Benutzer abgebrochen hat.
+    ''' Reports the progress; False once the user has cancelled.
     ''' </summary>
     Public Function SetState(ByVal lngValue As Long, ByVal strState As String) As Boolean
         Try
@@ -63,7 +63,7 @@ Public Class clsProgessAction
             TraceIn()
             m_PWWindow = wnd
             m_ActionCallback.Invoke(CALLBACK_TYPE.START, m_CallbackData)
-            ' Der Suchlauf schliesst das Fenster nicht selbst
+            ' The scan does not close the window itself
             wnd.Unload()
             TraceOut(Nothing)
         Catch ex As Exception

@@ -1,11 +1,11 @@
 Imports WelraTo
 
 ''' <summary>
-''' Der Knoten eines Geräts im Projekt. Er hält den Gerätetreiber, seine Eltern- und Kindknoten,
-''' den Online- und den Änderungszustand und meldet diese über IPACTwareProjectNodeEvents.
-''' Connect, Disconnect, Upload und Download rufen den Treiber und melden ihr Ende über
-''' IPACTwareProjectNodeIntEvents. Beim Anlegen trägt sich der Knoten in die persistenten Objekte
-''' der Datenbank ein, bei Terminate wieder aus.
+''' The node of a device in the project. It holds the device driver, its parent and child nodes,
+''' the online and the changed state, and reports these through IPACTwareProjectNodeEvents.
+''' Connect, Disconnect, Upload and Download call the driver and report their end through
+''' IPACTwareProjectNodeIntEvents. When created, the node adds itself to the persistent objects
+''' of the database, and removes itself on Terminate.
 ''' </summary>
 Public Class clsProjectNode
     Inherits clsPWBase
@@ -40,7 +40,7 @@ Public Class clsProjectNode
     End Property
 
     ''' <summary>
-    ''' Treiber von Kindknoten, die keine clsProjectNode sind, nach Descriptor-Id; hier stets leer.
+    ''' Drivers of child nodes that are no clsProjectNode, by descriptor id; always empty here.
     ''' </summary>
     Friend ReadOnly Property DummyDtmCol() As clsCollection
         Get
@@ -55,7 +55,7 @@ Public Class clsProjectNode
     End Property
 
     ''' <summary>
-    ''' Momentaufnahme der Einträge, damit sich eine Senke beim Aufruf austragen kann.
+    ''' A snapshot of the entries, so that a sink can unregister while it is called.
     ''' </summary>
     Private Function Sinks(ByVal col As clsCollection) As Object()
         Dim arrRet(CInt(col.Count) - 1) As Object
@@ -115,7 +115,7 @@ Public Class clsProjectNode
     End Sub
 
     ''' <summary>
-    ''' Die Fenster des Knotens (ctrlParameter, ctrlProperties) tragen sich hier ein und aus.
+    ''' The node's windows (ctrlParameter, ctrlProperties) register and unregister here.
     ''' </summary>
     Friend Sub AddWindow(ByVal wnd As IPACTwareWindow)
         Try
@@ -150,7 +150,7 @@ Public Class clsProjectNode
     End Sub
 
     ''' <summary>
-    ''' Der Knoten wird gelöscht: er verlässt die persistenten Objekte der Datenbank.
+    ''' The node is deleted: it leaves the persistent objects of the database.
     ''' </summary>
     Friend Sub Terminate()
         Try
@@ -327,8 +327,8 @@ Public Class clsProjectNode
     End Function
 
     ''' <summary>
-    ''' Der Datenblock, den clsPWDO.CreateNodeFromBlob und CreateNodeFromClipboardBlob wieder lesen:
-    ''' Id, Vendor, Nicname, Datumsangaben, Kommentar und je Parameter "ParData" &amp; Name.
+    ''' The data block that clsPWDO.CreateNodeFromBlob and CreateNodeFromClipboardBlob read back:
+    ''' Id, Vendor, Nicname, the dates, the comment and, for each parameter, "ParData" &amp; Name.
     ''' </summary>
     Public Function GetData() As String Implements IPACTwarePersistentData.GetData
         Dim strRet As String = ""
@@ -356,7 +356,7 @@ Public Class clsProjectNode
     End Function
 
     ''' <summary>
-    ''' Übernimmt die Parameter ("ParData" &amp; Name) eines Datenblocks aus GetData in den Treiber.
+    ''' Puts the parameters ("ParData" &amp; Name) of a data block from GetData into the driver.
     ''' </summary>
     Public Sub SetData(ByVal data As String) Implements IPACTwarePersistentData.SetData
         Dim rdrIn As New System.Resources.ResXResourceReader(New System.IO.MemoryStream(System.Text.Encoding.UTF8.GetBytes(data)))
@@ -375,8 +375,8 @@ Public Class clsProjectNode
     End Sub
 
     ''' <summary>
-    ''' Der Elternknoten; ein Wurzelknoten nennt das Geräteobjekt, dessen Id kein Knoten der
-    ''' Projektdatei trägt, so dass er beim Laden wieder Wurzel wird.
+    ''' The parent node; a root node names the device object, whose id no node of the project
+    ''' file carries, so that it becomes a root again when loaded.
     ''' </summary>
     Public ReadOnly Property ParentNode() As IPACTwareDescriptor Implements IPACTwarePersistentData.ParentNode
         Get
@@ -404,7 +404,7 @@ Public Class clsProjectNode
 
 #Region "IPACTwareProjectNodeTopology"
     ''' <summary>
-    ''' Ein Kind ist gültig, wenn eines seiner benötigten Protokolle hier unterstützt wird.
+    ''' A child is valid when one of its required protocols is supported here.
     ''' </summary>
     Public Function AddChildValid(ByVal node As IPACTwareCatalogueNode) As Boolean Implements IPACTwareProjectNodeTopology.AddChildValid
         Dim blnRet As Boolean = False
@@ -482,8 +482,8 @@ Public Class clsProjectNode
     End Property
 
     ''' <summary>
-    ''' Verbindet den Treiber mit dem Gerät. Der neue Zustand geht als OnOnlineState (2 verbunden,
-    ''' 1 getrennt) an die Knotensenken, danach OnConnect an die Int-Senken.
+    ''' Connects the driver to the device. The new state goes as OnOnlineState (2 connected,
+    ''' 1 disconnected) to the node sinks, then OnConnect to the Int sinks.
     ''' </summary>
     Public Function Connect() As Boolean Implements IPACTwareProjectNodeInt.Connect
         Dim blnRet As Boolean = False
@@ -523,7 +523,7 @@ Public Class clsProjectNode
     End Function
 
     ''' <summary>
-    ''' Liest die Parameter aus dem Gerät in den Treiber; der Knoten gilt danach als geändert.
+    ''' Reads the parameters from the device into the driver; the node then counts as changed.
     ''' </summary>
     Public Function Upload() As Boolean Implements IPACTwareProjectNodeInt.Upload
         Dim blnRet As Boolean = False
@@ -543,7 +543,7 @@ Public Class clsProjectNode
     End Function
 
     ''' <summary>
-    ''' Schreibt die Parameter des Treibers in das Gerät.
+    ''' Writes the driver's parameters to the device.
     ''' </summary>
     Public Function Download() As Boolean Implements IPACTwareProjectNodeInt.Download
         Dim blnRet As Boolean = False
@@ -588,7 +588,7 @@ Public Class clsProjectNode
     End Function
 
     ''' <summary>
-    ''' Die Aufrufe laufen synchron; es bleibt nichts abzubrechen.
+    ''' The calls run synchronously; nothing is left to cancel.
     ''' </summary>
     Public Function Cancel() As Boolean Implements IPACTwareProjectNodeInt.Cancel
         Return True
@@ -603,7 +603,7 @@ Public Class clsProjectNode
     End Sub
 
     ''' <summary>
-    ''' Nach dem Speichern des Projekts gilt der Knoten als ungeändert.
+    ''' Once the project is saved, the node counts as unchanged.
     ''' </summary>
     Public Sub OnSaveData(ByVal name As String) Implements IPACTwareDatabaseEvents.OnSaveData
         Try
@@ -621,8 +621,8 @@ Public Class clsProjectNode
 #End Region
 
     ''' <summary>
-    ''' changedate vor creationdate, wie clsAction sie übergibt. Eine leere id gibt dem Knoten eine
-    ''' neue GUID.
+    ''' changedate before creationdate, as clsAction passes them. An empty id gives the node a
+    ''' new GUID.
     ''' </summary>
     Public Sub New(ByVal dtm As PACTwareConfigDTM, ByVal cataloguenode As IPACTwareCatalogueNode, ByVal parentnode As IPACTwareProjectNode, ByVal id As String, ByVal changedate As Date, ByVal creationdate As Date, ByVal comment As String)
         MyBase.New()

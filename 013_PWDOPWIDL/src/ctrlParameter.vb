@@ -1,7 +1,7 @@
 ''' <summary>
-''' Das Parameterfenster eines Geräteknotens: es listet die Parameter seines Treibers (Name, Wert).
-''' Ein geänderter Wert geht in den Treiber zurück und markiert den Knoten als geändert. Der Knoten
-''' ist der beim Öffnen gewählte Projektknoten des Kernels (SelectedProjectNode).
+''' The parameter window of a device node: it lists its driver's parameters (name, value).
+''' A changed value goes back to the driver and marks the node as changed. The node is the
+''' kernel's project node selected when the window opens (SelectedProjectNode).
 ''' </summary>
 Public Class ctrlParameter
     Inherits ctrlPWBase
@@ -42,7 +42,7 @@ Public Class ctrlParameter
     End Function
 
     ''' <summary>
-    ''' Der eingegebene Text wird in den Typ des alten Werts gewandelt und dem Treiber übergeben.
+    ''' The text entered is converted to the type of the old value and handed to the driver.
     ''' </summary>
     Private Sub m_Grid_CellEndEdit(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles m_Grid.CellEndEdit
         Dim par As WelraTo.PACTwareParameter

@@ -1,6 +1,6 @@
 ''' <summary>
-''' Der treiberspezifische Eintrag des Gerätemenüs (UT_CONTROL_DTM_SPECIFIC): die Werte des
-''' Treibers wie in ctrlParameter, nur zum Lesen.
+''' The driver-specific entry of the device menu (UT_CONTROL_DTM_SPECIFIC): the driver's values
+''' as in ctrlParameter, read only.
 ''' </summary>
 Public Class ctrlProperties
     Inherits ctrlParameter

@@ -1,13 +1,13 @@
 ''' <summary>
-''' Helfer für die Gerätetreiber. Die Treiber sind verwaltete Objekte: sie werden vom Garbage
-''' Collector freigegeben und über ihre Referenz verglichen.
+''' Helpers for the device drivers. The drivers are managed objects: the garbage collector frees
+''' them, and they are compared by reference.
 ''' </summary>
 Module modDtmHelper
 
     Public Sub ReleaseComDtm(ByVal dtm As Object)
         Try
             TraceIn()
-            ' Nichts freizugeben: der letzte Verweis auf den Treiber entfällt beim Aufrufer
+            ' Nothing to free: the caller drops the last reference to the driver
             TraceOut(Nothing)
         Catch ex As Exception
             ShowExeption(ex)

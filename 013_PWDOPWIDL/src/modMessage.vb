@@ -1,6 +1,6 @@
 ''' <summary>
-''' Meldungen des Geräteobjekts. Die Texte stehen im Abschnitt "Errors" der Sprachdatei; die
-''' deutschen Texte hier gelten, wenn dort keiner steht.
+''' Messages of the device object. The texts are in the "Errors" section of the language file;
+''' the German texts here apply where it has none.
 ''' </summary>
 Module modMessage
 
