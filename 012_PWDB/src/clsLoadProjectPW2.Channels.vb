@@ -50,23 +50,17 @@ Partial Friend Class clsLoadProjectPW2
                         rw.AddResource(CNODE_VERSION, "1")
                         rw.AddResource(CNODE_VENDOR, hChannelCat.Vendor)
                         rw.AddResource(CNODE_ID, strChannelId)
-                        rw.AddResource(CNODE_NICNAME, hChannelCat.Name)
+                        rw.AddResource(CNODE_NICNAME, PWUtil.modResXml.GetEntry(New System.Resources.ResXResourceReader(New System.IO.StringReader(CType(hChannelCat, PWID.IPACTwarePersistentData).GetData)), CNODE_NICNAME, ""))
                         rw.AddResource(CNODE_TYPE, CNODETYPE_CHANNEL)
                         rw.AddResource(CNODE_NAME, hChannelCat.Name)
                         rw.AddResource(CNODE_SINGLECHANNEL, Not m_ChannelVisible)
                         rw.AddResource(CNODE_PROTOCOLL, hProtocol.Name)
                         rw.AddResource(CNODE_PROTOCOLLID, hProtocol.Id)
-                        ' die Kanalnummer wie in der PW2-Datei: Parameter ChannelNumber, Datentyp 3
-                        ' (Int32), zum Kommunikationsknoten id
-                        rw.AddResource(CNODE_DATAID, id)
-                        rw.AddResource(CNODE_DATA, lngChannel)
-                        rw.AddResource(CNODE_PAR_NAME, "ChannelNumber")
-                        rw.AddResource(CNODE_PAR_DATATYPE, 3)
+                        ' Its position in Childs, by which the import finds a device's channel
+                        rw.AddResource(CNODE_PAR_DATA & "ChannelNumber", hNode.Childs.Count + 1)
                         rw.Generate()
 
-                        If CType(hChannelCat.DeviceObject, PWID.IPACTwareDeviceInt).CreateNodeFromBlob(hNode, System.Text.Encoding.UTF8.GetString(ms.ToArray)) Then
-                            PWBO.Project.GetProjectNode(strChannelId).Visible = m_ChannelVisible
-                        End If
+                        CType(hChannelCat.DeviceObject, PWID.IPACTwareDeviceInt).CreateNodeFromBlob(hNode, System.Text.Encoding.UTF8.GetString(ms.ToArray))
                     End If
                 Next
             End If

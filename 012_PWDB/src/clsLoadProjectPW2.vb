@@ -470,8 +470,9 @@ Partial Friend Class clsLoadProjectPW2
 
                                         Dim ByteArray() As Byte
 
-                                        ' One byte per character: "AB" becomes 65,66.
-                                        ReDim ByteArray(Len(keyValue) - 1)
+                                        ' ReDim with Len gives Len+1 bytes, so the last byte stays
+                                        ' 0. For example, "AB" becomes 65,66,0.
+                                        ReDim ByteArray(Len(keyValue))
 
                                         For z = 1 To Len(keyValue)
                                             ByteArray(z - 1) = Asc(Mid(keyValue, z, 1))
@@ -513,7 +514,7 @@ Partial Friend Class clsLoadProjectPW2
             incProggress = incProggress + incStep
             m_PWWindow.OnProgress(incProggress, text)
             cbEvent = CType(m_PWDB.CallbackCol(i), PWID.IPACTwareDatabaseEvents)
-            cbEvent.OnLoadData("")
+            cbEvent.OnLoadData(m_FileName)
         Next
         OpenProjectDatabase = NodeCode
     End Function

@@ -132,6 +132,8 @@ Public Class clsAction
         ' construction does not reach PWIDLEvent before the node exists.
         configdtm.DTMEvent = Nothing
         projectnode = New clsProjectNode(configdtm, actiondata.CatalogueNode, actiondata.ParentNode, cataloguepath, changedate, creationdate, dtmcomment)
+        ' A single channel is hidden before anyone is told of it; its children show under its parent.
+        projectnode.Visible = Not CBool(PWUtil.modResXml.GetEntry(actiondata.ResXml, "SingleChannel", False))
         configdtm.DTMEvent = PWIDLEvent
 
         If Not parenttopology Is Nothing Then

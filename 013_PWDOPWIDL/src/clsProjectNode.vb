@@ -343,6 +343,7 @@ Public Class clsProjectNode
             wrtOut.AddResource("CreationDate", m_CreationDate)
             wrtOut.AddResource("ChangeDate", m_ChangeDate)
             wrtOut.AddResource("Comment", m_Comment)
+            wrtOut.AddResource("SingleChannel", Not m_Visible)
             For Each par As PACTwareParameter In m_Dtm.Parameter
                 wrtOut.AddResource(CNODE_PAR_DATA & par.name, par.value)
             Next

@@ -55,4 +55,48 @@ Public Class ImportPWTests
             main.Close()
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Creates a node of the catalogue entry nicname under parent from a blob as the import writes
+    ''' it, with the further keys and values given; returns the node.
+    ''' </summary>
+    Private Function FromBlob(ByVal main As TestMain, ByVal parent As IPACTwareDescriptor, ByVal nicname As String, ByVal ParamArray keys() As Object) As IPACTwareProjectNode
+        Dim stm As New IO.MemoryStream
+        Dim rw As New Resources.ResXResourceWriter(stm)
+        Dim strId As String = Guid.NewGuid.ToString
+        rw.AddResource("Version", "1")
+        rw.AddResource("Vendor", "PW Stand-in")
+        rw.AddResource("Id", strId)
+        rw.AddResource("Nicname", nicname)
+        For i As Integer = 0 To UBound(keys) Step 2
+            rw.AddResource(CStr(keys(i)), keys(i + 1))
+        Next
+        rw.Generate()
+        Assert.True(CType(main.Kernel.Catalogue.Item(1).DeviceObject, IPACTwareDeviceInt).CreateNodeFromBlob(parent, Text.Encoding.UTF8.GetString(stm.ToArray)))
+        Return main.Kernel.Project.GetProjectNode(strId)
+    End Function
+
+    ''' <summary>
+    ''' A single channel, as the import writes it, is hidden: its device shows under the
+    ''' communication driver, also after Save and Open.
+    ''' </summary>
+    <Fact>
+    Public Sub SingleChannelStaysHiddenAfterSaveAndOpen()
+        Dim strFile As String = IO.Path.Combine(NewTempFolder(), "alt.PW3")
+        Dim main As TestMain = StartProgram()
+        Try
+            Dim tree As TreeView = ProjectTree(main)
+            FromBlob(main, FromBlob(main, FromBlob(main, Nothing, "pw-comm"), "pw-channel", "SingleChannel", True, "ParDataChannelNumber", 1), "pw-sensor")
+            Pump()
+            Assert.Equal("HOST PC|  pw-comm|    pw-sensor", TreeText(tree))
+            Assert.True(main.Action.SaveProject(strFile))
+            Assert.True(main.Action.NewProject("", PACTwareEnumSaveMode.PWSM_INTERACTIVE))
+            Assert.True(main.Action.OpenProject(strFile, PACTwareEnumSaveMode.PWSM_INTERACTIVE))
+            Pump()
+            Assert.Equal("HOST PC|  pw-comm|    pw-sensor", TreeText(tree))
+            Assert.Equal(1, CObj(NodesOf(main, "pw-channel")(0).ObjectPointer).Parameter.Item("ChannelNumber").value)
+        Finally
+            main.Close()
+        End Try
+    End Sub
 End Class
