@@ -328,7 +328,8 @@ Public Class clsProjectNode
 
     ''' <summary>
     ''' The data block that clsPWDO.CreateNodeFromBlob and CreateNodeFromClipboardBlob read back:
-    ''' Id, Vendor, Nicname, the dates, the comment and, for each parameter, "ParData" &amp; Name.
+    ''' Id, Vendor, Nicname, the dates, the comment, SingleChannel (a hidden channel) and, for each
+    ''' parameter, "ParData" &amp; Name.
     ''' </summary>
     Public Function GetData() As String Implements IPACTwarePersistentData.GetData
         Dim strRet As String = ""
@@ -343,6 +344,7 @@ Public Class clsProjectNode
             wrtOut.AddResource("CreationDate", m_CreationDate)
             wrtOut.AddResource("ChangeDate", m_ChangeDate)
             wrtOut.AddResource("Comment", m_Comment)
+            wrtOut.AddResource("SingleChannel", Not m_Visible)
             For Each par As PACTwareParameter In m_Dtm.Parameter
                 wrtOut.AddResource(CNODE_PAR_DATA & par.name, par.value)
             Next
