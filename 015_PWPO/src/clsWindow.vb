@@ -1,7 +1,8 @@
 ''' <summary>
-''' A window of the main window: a view on a tab page, a modal dialog holding a control, or a
-''' progress dialog for a window-events object. Closing it, from its control, the user or the host,
-''' unloads the control (which answers with OnUnload) and removes the window from the collection.
+''' A window of the main window: a view in an MDI child form, a modal dialog holding a control, or
+''' a progress dialog for a window-events object. Closing it, from its control, the user or the
+''' host, unloads the control (which answers with OnUnload) and removes the window from the
+''' collection.
 ''' </summary>
 Public Class clsWindow
     Implements IPACTwareWindow
@@ -23,21 +24,22 @@ Public Class clsWindow
     Private m_Closed As Boolean
 
     ''' <summary>
-    ''' A window for ctrl: a tab page of the host when asView, else a dialog sized to the control.
+    ''' A form sized to ctrl: a child window of the host when asView, else a dialog.
     ''' </summary>
     Friend Sub New(ByVal host As frmMain, ByVal ctrl As Control, ByVal asView As Boolean)
+        Dim frm As New Form
         m_Host = host
         m_Control = CType(ctrl, IPACTwareControl)
+        frm.ClientSize = ctrl.Size
+        frm.ShowInTaskbar = False
         If asView Then
-            m_Container = New TabPage
+            frm.MdiParent = host
         Else
-            Dim frm As New Form
-            frm.ClientSize = ctrl.Size
             frm.StartPosition = FormStartPosition.CenterParent
-            frm.ShowInTaskbar = False
-            AddHandler frm.FormClosed, AddressOf Container_FormClosed
-            m_Container = frm
         End If
+        ' A child window closed by its close box unloads as its Unload does.
+        AddHandler frm.FormClosed, AddressOf Container_FormClosed
+        m_Container = frm
         ctrl.Dock = DockStyle.Fill
         m_Container.Controls.Add(ctrl)
     End Sub

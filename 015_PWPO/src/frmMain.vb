@@ -1,7 +1,7 @@
 ''' <summary>
 ''' The main window and UI kernel. It starts the kernel, loads the add-ins listed in the registry,
-''' hosts every view (as a tab), dialog and progress window the parts ask for, and terminates the
-''' kernel when it closes.
+''' hosts every view (as an MDI child window), dialog and progress window the parts ask for, and
+''' terminates the kernel when it closes.
 ''' </summary>
 Public Class frmMain
     Inherits Form
@@ -22,24 +22,24 @@ Public Class frmMain
     Private m_Addins As New clsCollection
     Private m_ProjectName As String = ""
     Private m_Changed As Boolean
-    Private m_Tabs As New TabControl
     Private m_Menu As New MenuStrip
     Private m_FileMenu As New ToolStripMenuItem("&Datei")
     Private m_ViewMenu As New ToolStripMenuItem("&Ansicht")
+    Private m_WindowMenu As New ToolStripMenuItem("&Fenster")
     Private m_HelpMenu As New ToolStripMenuItem("&Hilfe")
 
     Public Sub New()
         Me.Size = New Size(1000, 700)
         Me.StartPosition = FormStartPosition.CenterScreen
-        m_Tabs.Dock = DockStyle.Fill
+        Me.IsMdiContainer = True
         m_FileMenu.DropDownItems.Add("&Neu", Nothing, Sub() CType(m_Kernel, IPACTwareAction).NewProject("", PACTwareEnumSaveMode.PWSM_INTERACTIVE))
         m_FileMenu.DropDownItems.Add("Ö&ffnen...", Nothing, Sub() CType(m_Kernel, IPACTwareAction).OpenProject("", PACTwareEnumSaveMode.PWSM_INTERACTIVE))
         m_FileMenu.DropDownItems.Add("&Speichern", Nothing, Sub() CType(m_Kernel, IPACTwareAction).SaveProject(m_Kernel.Project.Name))
         m_FileMenu.DropDownItems.Add("Speichern &unter...", Nothing, Sub() CType(m_Kernel, IPACTwareAction).SaveProject(""))
         m_FileMenu.DropDownItems.Add(New ToolStripSeparator)
         m_FileMenu.DropDownItems.Add("&Beenden", Nothing, Sub() Me.Close())
-        m_Menu.Items.AddRange(New ToolStripItem() {m_FileMenu, m_ViewMenu, m_HelpMenu})
-        Me.Controls.Add(m_Tabs)
+        m_WindowMenu.DropDownItems.Add("&Nebeneinander", Nothing, Sub() Me.LayoutMdi(MdiLayout.TileVertical))
+        m_Menu.Items.AddRange(New ToolStripItem() {m_FileMenu, m_ViewMenu, m_WindowMenu, m_HelpMenu})
         Me.Controls.Add(m_Menu)
         Me.MainMenuStrip = m_Menu
         Call UpdateCaption()
@@ -117,14 +117,17 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' The add-ins unload first, while their windows still exist, then the windows close and the
-    ''' kernel terminates.
+    ''' A changed project is asked for as File → New asks (Abbrechen keeps the program open). Then
+    ''' the add-ins unload, while their windows still exist, the windows close and the kernel
+    ''' terminates.
     ''' </summary>
     Protected Overrides Sub OnFormClosing(ByVal e As FormClosingEventArgs)
         MyBase.OnFormClosing(e)
         If e.Cancel Or m_Kernel Is Nothing Then Exit Sub
         Try
             TraceIn()
+            If m_Kernel.Project.Changed Then e.Cancel = Not CType(m_Kernel, IPACTwareAction).NewProject("", PACTwareEnumSaveMode.PWSM_INTERACTIVE)
+            If e.Cancel Then Exit Sub
             For Each addin As IPACTwareAddinKernel In m_Addins
                 addin.Unload()
             Next
@@ -299,8 +302,8 @@ Public Class frmMain
             If strProgId <> "" And Not modal Then
                 ' An add-in's view that is open already comes to the front.
                 For Each wnd In m_Windows
-                    If TypeOf srcobj Is IPACTwareAddinKernel And wnd.Source Is srcobj And wnd.TypInfo = typinfo And TypeOf wnd.Container Is TabPage Then
-                        m_Tabs.SelectedTab = CType(wnd.Container, TabPage)
+                    If TypeOf srcobj Is IPACTwareAddinKernel And wnd.Source Is srcobj And wnd.TypInfo = typinfo And CType(wnd.Container, Form).IsMdiChild Then
+                        CType(wnd.Container, Form).Activate()
                         Return wnd.id
                     End If
                 Next
@@ -320,8 +323,7 @@ Public Class frmMain
                     If modal Then
                         Call ShowModal(wnd)
                     Else
-                        m_Tabs.TabPages.Add(CType(wnd.Container, TabPage))
-                        m_Tabs.SelectedTab = CType(wnd.Container, TabPage)
+                        CType(wnd.Container, Form).Show()
                     End If
                 Else
                     m_Windows.Remove(wnd.id)
@@ -362,12 +364,6 @@ Public Class frmMain
 
     Friend Sub RemoveWindow(ByVal wnd As clsWindow)
         m_Windows.Remove(wnd.id)
-        If TypeOf wnd.Container Is TabPage Then
-            ' Mono's TabControl throws when its last page goes while a control on it has the focus.
-            If wnd.Container.ContainsFocus Then Me.ActiveControl = m_Tabs
-            m_Tabs.TabPages.Remove(CType(wnd.Container, TabPage))
-            wnd.Container.Dispose()
-        End If
     End Sub
 
     Public Function Item(ByVal id As String) As IPACTwareWindow Implements IPACTwareWindowCollection.Item

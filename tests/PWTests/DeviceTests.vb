@@ -194,6 +194,27 @@ Public Class DeviceTests
     End Sub
 
     ''' <summary>
+    ''' Fenster → Nebeneinander shows the project and the clipboard side by side, so that a project
+    ''' node can be dragged from the one onto the other, which copies it.
+    ''' </summary>
+    <Fact>
+    Public Sub TiledViewsShowSideBySideAndNodeDroppedOnClipboardIsCopied()
+        Dim main As TestMain = StartProgram()
+        Try
+            Dim tree As TreeView = ProjectTree(main)
+            Dim clip As TreeView = ClipboardTree(main)
+            Dim sensor As IPACTwareProjectNode = AddSensor(main)
+            ClickMenu(main, "Fenster", "Nebeneinander")
+            Assert.True(tree.Visible And clip.Visible)
+            Assert.False(tree.RectangleToScreen(tree.ClientRectangle).IntersectsWith(clip.RectangleToScreen(clip.ClientRectangle)))
+            Drop(clip, Nothing, Id(sensor))
+            Assert.Equal("pw-sensor", main.Kernel.Clipboard.Collection.Item(1).Caption)
+        Finally
+            main.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' The project tree, a line a node with the path of captions to it and the driver's
     ''' parameters, sorted ("HOST PC > pw-comm Port=COM1 Baudrate=9600", ...): nodes of one caption
     ''' under one parent may show in either order.
@@ -225,8 +246,8 @@ Public Class DeviceTests
             ' The sensor's tag changed in its parameter view (a double click on the node).
             SelectNode(tree, NodesOf(main, "pw-sensor")(0))
             Raise(tree, "OnDoubleClick", EventArgs.Empty)
-            ' The view opens as the front tab: the tab page holds the view, the view its grid.
-            Dim grid As DataGridView = CType(CType(tree.Parent.Parent.Parent, TabControl).SelectedTab.Controls(0).Controls(0), DataGridView)
+            ' The view opens as the active child window, which holds the view, the view its grid.
+            Dim grid As DataGridView = CType(main.ActiveMdiChild.Controls(0).Controls(0), DataGridView)
             grid.CurrentCell = grid.Rows(1).Cells(1)
             grid.BeginEdit(True)
             grid.EditingControl.Text = "PT 200"

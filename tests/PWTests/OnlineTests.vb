@@ -50,7 +50,7 @@ Public Class OnlineTests
             Dim tree As TreeView = ProjectTreeNode(main, sensor).TreeView
             tree.SelectedNode = ProjectTreeNode(main, sensor)
             Raise(tree, "OnDoubleClick", EventArgs.Empty)
-            Dim window As Control = main.Controls.OfType(Of TabControl).First.SelectedTab.Controls(0)
+            Dim window As Control = main.ActiveMdiChild.Controls(0)
             Assert.Equal("ctrlParameter", window.GetType.Name)
             Dim grid As DataGridView = window.Controls.OfType(Of DataGridView).First
             grid.CurrentCell = grid.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells(0).Value) = "Tag").Cells(1)

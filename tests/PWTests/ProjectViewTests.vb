@@ -97,7 +97,7 @@ Public Class ProjectViewTests
             mnu.Items.Cast(Of ToolStripItem).Last.PerformClick()
             mnu.Close()
             Pump()
-            Assert.Equal("ctrlProperties", main.Controls.OfType(Of TabControl).Single.SelectedTab.Controls(0).GetType.Name)
+            Assert.Equal("ctrlProperties", main.ActiveMdiChild.Controls(0).GetType.Name)
         Finally
             main.Close()
         End Try

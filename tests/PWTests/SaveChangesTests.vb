@@ -1,10 +1,11 @@
 ''' <summary>
-''' File → New with unsaved changes asks through the kernel's save-changes window (ctrlChanged).
+''' File → New and closing the main window with unsaved changes ask through the kernel's
+''' save-changes window (ctrlChanged).
 ''' </summary>
 Public Class SaveChangesTests
 
     Private Shared Sub NewAnswering(ByVal main As TestMain, ByVal button As String)
-        WhenShown("ctrlChanged", Sub(c) c.Controls.OfType(Of Button).Single(Function(b) b.Text = button).PerformClick())
+        WhenShown("ctrlChanged", Sub(c) AnswerChanged(c, button))
         ClickMenu(main, "Datei", "Neu")
     End Sub
 
@@ -34,6 +35,23 @@ Public Class SaveChangesTests
             Assert.False(main.Kernel.Project.Changed)
             Assert.Equal(strSaved, IO.File.ReadAllText(strFile))
         Finally
+            main.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ExitAfterChangeAsksAndAbbrechenKeepsProgramOpen()
+        Dim main As TestMain = StartProgram()
+        Try
+            Dim tree As TreeView = ProjectTree(main)
+            Dim strId As String = Id(AddSensor(main))
+            main.CloseAnswer = "Abbrechen"
+            ClickMenu(main, "Datei", "Beenden")
+            Assert.True(main.Visible And tree.Visible)
+            Assert.NotNull(TreeNodeOf(tree, strId))
+            Assert.True(main.Kernel.Project.Changed)
+        Finally
+            main.CloseAnswer = "Verwerfen"
             main.Close()
         End Try
     End Sub

@@ -109,6 +109,25 @@ Public Class TraceMonitorTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Closing the monitor's child window unloads it: the View menu's entry loses its check and
+    ''' opens the monitor again.
+    ''' </summary>
+    <Fact>
+    Public Sub ClosingChildWindowUnloadsMonitor()
+        Dim main As TestMain = StartProgram()
+        Try
+            Dim mnuView As ToolStripMenuItem = main.MainMenuStrip.Items.OfType(Of ToolStripMenuItem).First(Function(m) m.Text = "&Ansicht")
+            Dim entryChecked As Func(Of Boolean) = Function() mnuView.DropDownItems.OfType(Of ToolStripMenuItem).First(Function(m) m.Text = "&Tracemonitor").Checked
+            OpenView(Of PWMonitor.ctrlMonitor)(main, "Tracemonitor").FindForm.Close()
+            Assert.False(entryChecked())
+            Assert.NotNull(OpenView(Of PWMonitor.ctrlMonitor)(main, "Tracemonitor"))
+            Assert.True(entryChecked())
+        Finally
+            main.Close()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub OpenStateSurvivesRestart()
         Dim main As TestMain = StartProgram()

@@ -17,8 +17,8 @@ Public Module modDeviceTest
     End Sub
 
     ''' <summary>
-    ''' Opens the view through the View menu and returns its control named name; a view's tab is
-    ''' brought to the front so that its nodes have their places on the screen.
+    ''' Opens the view through the View menu and returns its control named name; the view's window
+    ''' is brought to the front so that its nodes have their places on the screen.
     ''' </summary>
     Public Function ViewControl(Of T As Control)(ByVal main As Form, ByVal entry As String, ByVal view As String, ByVal name As String) As T
         ClickMenu(main, "Ansicht", entry)
@@ -32,13 +32,10 @@ Public Module modDeviceTest
     End Function
 
     ''' <summary>
-    ''' Brings the tab of the view holding ctl to the front.
+    ''' Brings the child window of the view holding ctl to the front.
     ''' </summary>
     Public Sub Front(ByVal ctl As Control)
-        While Not TypeOf ctl Is TabPage
-            ctl = ctl.Parent
-        End While
-        CType(ctl.Parent, TabControl).SelectedTab = CType(ctl, TabPage)
+        ctl.FindForm.Activate()
     End Sub
 
     Public Function ProjectTree(ByVal main As Form) As TreeView

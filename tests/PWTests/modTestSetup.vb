@@ -99,13 +99,20 @@ End Module
 
 ''' <summary>
 ''' The main window with its message boxes recorded and answered: by the queued answers, else Yes
-''' where the box asks, else OK.
+''' where the box asks, else OK. The save question on closing is answered with CloseAnswer.
 ''' </summary>
 Public Class TestMain
     Inherits PWPO.frmMain
 
     Public Messages As New List(Of String)
     Public Answers As New Queue(Of PACTwareEnumMessageReturn)
+    Public CloseAnswer As String = "Verwerfen"
+
+    Protected Overrides Sub OnFormClosing(ByVal e As FormClosingEventArgs)
+        Using tmr As Timer = Answering("ctrlChanged", Sub(c) AnswerChanged(c, CloseAnswer))
+            MyBase.OnFormClosing(e)
+        End Using
+    End Sub
 
     Public Overrides Function ShowMessageBox(ByVal owner As Object, ByVal text As String, ByVal title As String, ByVal buttons As PACTwareEnumMessageTypes) As PACTwareEnumMessageReturn
         Messages.Add(text)

@@ -57,6 +57,13 @@ Public Module modViewTests
     End Function
 
     ''' <summary>
+    ''' Clicks the button of the kernel's save-changes window (ctrlChanged) with this text.
+    ''' </summary>
+    Public Sub AnswerChanged(ByVal changed As Control, ByVal button As String)
+        changed.Controls.OfType(Of Button).Single(Function(b) b.Text = button).PerformClick()
+    End Sub
+
+    ''' <summary>
     ''' Answers the next file dialog (Mono's) with this file name.
     ''' </summary>
     Public Sub WhenFileDialog(ByVal fileName As String)
