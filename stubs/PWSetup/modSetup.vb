@@ -22,7 +22,7 @@ Public Module modSetup
         SetValue(CREGPATH & "\PWDB", "", "PWDB.clsPWDB")
         SetValue(CREGPATH & "\PWUA", "", "PWUA.clsPWUA")
         SetValue(CREGPATH & "\PWDO\PWIDL", "", "PWDO_PWIDL.clsPWDO")
-        For Each addin As String In New String() {"PWPROJECT", "PWCATALOGUE", "PWClipboard", "PWMonitor", "PWErrorMonitor", "PWErrorMsg"}
+        For Each addin As String In New String() {"PWPROJECT", "PWCATALOGUE", "PWClipboard", "PWMonitor", "PWErrorMonitor", "PWErrorMsg", "PWHARTScan"}
             SetValue(CREGPATH & "\Addins\" & addin, "", addin & ".clsAddin")
         Next
 

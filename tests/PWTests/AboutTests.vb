@@ -16,7 +16,7 @@ Public Class AboutTests
                                        End Sub)
                 item.PerformClick()
             Next
-            Assert.Equal(6, colShown.Count)
+            Assert.Equal(7, colShown.Count)
             Assert.All(colShown, Sub(s) Assert.Matches("^Info über (.+)\.\.\. = \1$", s))
         Finally
             main.Close()
