@@ -120,7 +120,7 @@ Public MustInherit Class clsDtmBase
         Return Nothing
     End Function
 
-    Public Function Escape(ByVal ctrl As PACTwareConfigDTM, ByVal action As String, ByVal data As Object) As Object Implements _QuaneVelConfigDTM.Escape
+    Public Overridable Function Escape(ByVal ctrl As PACTwareConfigDTM, ByVal action As String, ByVal data As Object) As Object Implements _QuaneVelConfigDTM.Escape
         Return Nothing
     End Function
 

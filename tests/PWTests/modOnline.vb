@@ -15,7 +15,7 @@ Public Module modOnline
         Return Node(main, "pw-sensor")
     End Function
 
-    Private Function CatalogueId(ByVal main As TestMain, ByVal name As String) As String
+    Public Function CatalogueId(ByVal main As TestMain, ByVal name As String) As String
         For i As Integer = 1 To main.Kernel.Catalogue.Count
             If main.Kernel.Catalogue.Item(i).Name = name Then Return Id(main.Kernel.Catalogue.Item(i))
         Next
