@@ -59,8 +59,8 @@ Public Class clsControlLanguageHelper
 			' recorded.
 			text = m_Col.Item(key, "")
 			Dim newtext As String
-			' With no language file, the recorded default is restored unchanged.
-			If m_Language.File = "" Then
+			' With no language object or file, the recorded default is restored unchanged.
+			If m_Language Is Nothing OrElse m_Language.File = "" Then
 				newtext = text
 			Else
 				newtext = GetString(key, text)
@@ -80,7 +80,7 @@ Public Class clsControlLanguageHelper
 				' and Trim drops the leading space.
 				key = ctrl.Name & "_ColumnHeader" & Trim(Str(col.Index))
 				text = m_Col.Item(key, "")
-				If m_Language.File = "" Then
+				If m_Language Is Nothing OrElse m_Language.File = "" Then
 					col.Text = text
 				Else
 					col.Text = GetString(key, text)

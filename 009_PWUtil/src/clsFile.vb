@@ -71,18 +71,18 @@ Public Class clsFile
     End Sub
 
     ''' <summary>
-    ''' The target is deleted before copying. If the copy then fails, nothing is reported and the
-    ''' old target is gone.
+    ''' The target is deleted before copying, unless the source is missing. A failed copy is raised
+    ''' to the caller.
     ''' </summary>
     Public Shared Sub ExtFileCopy(ByVal File As String, ByVal newfile As String)
-        If FileExist(newfile) Then
+        If FileExist(newfile) And FileExist(File) Then
             ExtKill(newfile)
         End If
         Try
             FileCopy(File, newfile)
             Exit Sub
         Catch
-            Exit Sub
+            Throw
         End Try
     End Sub
 

@@ -29,7 +29,19 @@ Public Class clsInifile
         Dim lines As New List(Of String)
         Dim value As String = lpDefault
         Dim i As Integer = FindKey(lpApplicationName, lpKeyName, lpFileName, lines)
-        If i >= 0 Then
+        If lpKeyName Is Nothing Then
+            ' Without a key the section's key names are listed, each ended by a null.
+            Dim inSection As Boolean = False
+            value = ""
+            For Each line As String In lines
+                line = Trim(line)
+                If line.StartsWith("[") Then
+                    inSection = (String.Compare(line, "[" & lpApplicationName & "]", True) = 0)
+                ElseIf inSection And InStr(line, "=") > 0 Then
+                    value = value & Trim(Left(line, InStr(line, "=") - 1)) & Chr(0)
+                End If
+            Next
+        ElseIf i >= 0 Then
             value = Trim(Mid(lines(i), InStr(lines(i), "=") + 1))
         End If
         value = Left(value, nSize - 1)
@@ -96,11 +108,9 @@ Public Class clsInifile
                     entry = ""
                 End If
             Else 'Alle Eintraege abfragen
-                ' The key sent is the text "0", and entry receives the whole buffer unparsed,
-                ' including the null and the space padding.
-                hSection = 0
-                GetPrivateProfileString(section, CStr(hSection), defval, SectionBuff, 1024, INIFILE)
-                entry = SectionBuff
+                ' No key is sent, so entry receives the section's key names, each ended by a null.
+                hSection = GetPrivateProfileString(section, vbNullString, defval, SectionBuff, 1024, INIFILE)
+                entry = Left(SectionBuff, hSection)
             End If
         Catch ex As Exception
         End Try

@@ -108,9 +108,9 @@ Public Class clsLanguage
             End If
         End If
 
-        ' Always selects the first entry, even when the default language came from a file further
-        ' down the list. No subscribers are registered yet, so no update is sent.
-        SetLanguage(0, False)
+        ' Selects the default language: the file that describes it, else the entry added first
+        ' above. No subscribers are registered yet, so no update is sent.
+        SetLanguage(If(defidx > 0, defidx - 1, 0), False)
 End Sub
     Public ReadOnly Property Helpfile() As String
         Get

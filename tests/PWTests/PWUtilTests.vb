@@ -21,6 +21,17 @@ Public Class PWUtilTests
             Assert.True(lang.SetLanguageLcid(1033, False))
             Assert.Equal("Text", lang.GetString("Sect", "Key", "Vorgabe"))
             Assert.Equal("Vorgabe", lang.GetString("Sect", "Missing", "Vorgabe"))
+
+            ' A file of the default language is selected, wherever the folder lists it.
+            IO.File.WriteAllLines(strPath & "/LANGUAGE/TESTLNG.GER", {"[Main]", "Language=Deutsch", "File=TESTLNG.GER", "LCID=407"})
+            IO.File.WriteAllLines(strPath & "/LANGUAGE/TESTLNG.FRA", {"[Main]", "Language=Francais", "File=TESTLNG.FRA", "LCID=40C"})
+            Assert.Equal("GER", New clsLanguage(New clsPACTware, "TESTLNG", "", "GER", "Deutsch", 1031).SelectedType)
+            ' An empty key lists the section's keys.
+            Assert.Equal("Language" & vbNullChar & "File" & vbNullChar & "LCID" & vbNullChar, clsInifile.GetSettingIni(strPath & "/LANGUAGE/TESTLNG.GER", "Main", "", ""))
+            ' Without a language object the controls keep their own texts.
+            Dim frm As New Form With {.Name = "frmTest", .Text = "Titel"}
+            Dim helper As New clsControlLanguageHelper(Nothing, frm)
+            Assert.Equal("Titel", frm.Text)
         Finally
             clsRegistry.SetRegValue(Registry.LocalMachine, "Software\PACTware\PACTware 3.0", "", "PATH", strOld)
         End Try
@@ -32,6 +43,14 @@ Public Class PWUtilTests
         Assert.Equal("42", CStr(clsRegistry.GetRegValue(Registry.CurrentUser, "Software\PWTests\", "Sub", "Value", "")))
         Assert.Equal("none", CStr(clsRegistry.GetRegValue(Registry.CurrentUser, "Software\PWTests\", "Sub", "Missing", "none")))
         Registry.CurrentUser.DeleteSubKeyTree("Software\PWTests")
+    End Sub
+
+    <Fact>
+    Public Sub FileCopyRaisesFailureAndKeepsTarget()
+        Dim strPath As String = NewTempFolder()
+        IO.File.WriteAllText(strPath & "/target", "alt")
+        Assert.ThrowsAny(Of Exception)(Sub() clsFile.ExtFileCopy(strPath & "/missing", strPath & "/target"))
+        Assert.Equal("alt", IO.File.ReadAllText(strPath & "/target"))
     End Sub
 
     <Fact>
