@@ -550,8 +550,10 @@ Public Class clsCatalogueNode
     End Property
     Public Function UnlockData() As Boolean _
         Implements IPACTwarePersistentData.UnlockData
+        UnlockData = False
         Try
             TraceIn()
+            UnlockData = True
             TraceOut(Nothing)
         Catch ex As Exception
             ShowExeption(ex)
