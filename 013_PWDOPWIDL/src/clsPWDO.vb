@@ -592,16 +592,11 @@ Public Class clsPWDO
             Dim c As Integer
             For i = 1 To (m_ObjPtrCol.Count)
                 p = CType(m_ObjPtrCol.Item(i, Nothing), IntPtr)
-                Do
-                    Try
-                        c = System.Runtime.InteropServices.Marshal.Release(p)
-                    Catch
-                        Exit Do
-                    End Try
-                    If c <= 0 Then
-                        Exit Do
-                    End If
-                Loop
+                ' Each stored pointer is released once; the other references belong to their holders
+                Try
+                    c = System.Runtime.InteropServices.Marshal.Release(p)
+                Catch
+                End Try
 
             Next i
             m_ObjPtrCol = Nothing
