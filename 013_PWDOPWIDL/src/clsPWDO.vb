@@ -199,8 +199,11 @@ Public Class clsPWDO
                                         p.SaveOlePicture(PACTware.Path & "temp.tmp", Pic)
                                         Dim f As System.IO.StreamReader
                                         f = New System.IO.StreamReader(PACTware.Path & "temp.tmp")
-                                        mainNodeImage = New System.Drawing.Icon(f.BaseStream)
-                                        f.Close()
+                                        Try
+                                            mainNodeImage = New System.Drawing.Icon(f.BaseStream)
+                                        Finally
+                                            f.Close()
+                                        End Try
                                     End If
                                 Catch ex As Exception
                                 End Try
@@ -443,12 +446,14 @@ Public Class clsPWDO
                     cataloguenode = clipboard.CatalogueObject
                 End If
             End If
-            If Not parent Is Nothing Then
-                If parent.CatalogueObject.DeviceObject Is modGlobalVariables.PWDO Then
+            If bRet = True Then
+                If Not parent Is Nothing Then
+                    If parent.CatalogueObject.DeviceObject Is modGlobalVariables.PWDO Then
+                        bRet = True
+                    End If
+                Else
                     bRet = True
                 End If
-            Else
-                bRet = True
             End If
             If bRet = True Then
 
