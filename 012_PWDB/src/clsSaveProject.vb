@@ -75,12 +75,6 @@ Friend Class clsSaveProject
 
             Try
 
-                ' A Nothing encoding writes UTF-8, and creating the writer replaces an existing
-                ' file.
-                xwrite = New System.Xml.XmlTextWriter(filename, Nothing)
-                xwrite.Formatting = System.Xml.Formatting.Indented
-                xwrite.Indentation = 2
-
                 xmlelement = xmltx.AddElement(xmltx, CPROJ_HEAD)
                 xmlsub = xmltx.AddElement(xmlelement, CPROJ_MAIN)
                 xmltx.AddAttribute(xmlsub, CPROJ_CREATORID, CType(m_PWDB, PWID.IPACTwareDescriptor).id)
@@ -134,14 +128,19 @@ SaveProjectNextNode:
                 cmax += max
                 m_PWWindow.OnProgress(cmax, [cstr])
 
-                ' The document is built in memory and written to the file only here.
+                ' The document is built in memory and written to the file only here. A Nothing
+                ' encoding writes UTF-8, and creating the writer replaces an existing file, so it
+                ' is created only once the document is complete.
+                xwrite = New System.Xml.XmlTextWriter(filename, Nothing)
+                xwrite.Formatting = System.Xml.Formatting.Indented
+                xwrite.Indentation = 2
                 xmltx.Save(xwrite)
 
                 xwrite.Close()
 
             Catch ex
-                ' The writer may be Nothing if its constructor failed, so Close is guarded
-                ' separately.
+                ' The writer is Nothing if the document or its constructor failed, so Close is
+                ' guarded separately.
                 ShowMessage(MSG_FILESAVE_ERR, , , ex.Message)
                 bret = False
                 Try

@@ -265,9 +265,43 @@ Public Class DeviceTests
             Pump()
             Assert.Equal(strSaved, ProjectText(main, tree))
             Assert.False(main.Kernel.Project.Changed)
+
+            ' A save that fails while the document is built leaves the file saved before.
+            Dim strKept As String = IO.File.ReadAllText(strFile)
+            main.Kernel.Database.AddPersistentObject(New Orphan)
+            Assert.False(main.Action.SaveProject(strFile))
+            Assert.Equal(strKept, IO.File.ReadAllText(strFile))
         Finally
             main.Close()
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Persistent data without a parent node, which a save cannot place in the file.
+    ''' </summary>
+    Private Class Orphan
+        Implements IPACTwareDescriptor, IPACTwarePersistentData
+        Public ReadOnly Property id As String = "orphan" Implements IPACTwareDescriptor.id
+        Public ReadOnly Property typ As PACTwareEnumObjectTyp Implements IPACTwareDescriptor.typ
+        Public ReadOnly Property ParentNode As IPACTwareDescriptor Implements IPACTwarePersistentData.ParentNode
+        Public ReadOnly Property Changed As Boolean Implements IPACTwarePersistentData.Changed
+        Public Function GetData() As String Implements IPACTwarePersistentData.GetData
+            Return "data"
+        End Function
+        Public Sub SetData(ByVal data As String) Implements IPACTwarePersistentData.SetData
+        End Sub
+        Public Function GetPersistentData(ByVal d As IPACTwareDescriptor) As String Implements IPACTwarePersistentData.GetPersistentData
+            Return ""
+        End Function
+        Public Function SetPersistentData(ByVal d As IPACTwareDescriptor, ByVal data As String) As Boolean Implements IPACTwarePersistentData.SetPersistentData
+            Return False
+        End Function
+        Public Function LockData() As Boolean Implements IPACTwarePersistentData.LockData
+            Return False
+        End Function
+        Public Function UnlockData() As Boolean Implements IPACTwarePersistentData.UnlockData
+            Return False
+        End Function
+    End Class
 
 End Class
