@@ -105,7 +105,7 @@ Friend Class clsLoadProject
             ok = CType(PWBO, IPACTwareAction).NewProject(m_FileName, PACTwareEnumSaveMode.NEWPROJECT)
 
             element = xml.GetFirstChildElement(element)
-            ' Nodes already loaded as the parent of an earlier node are skipped inside
+            ' Nodes already loaded or failed as the parent of an earlier node are skipped inside
             ' LoadDataNode.
             While Not element Is Nothing
                 'progressbar aktualisieren
@@ -152,7 +152,8 @@ Friend Class clsLoadProject
         'selektieren der information
         idpers = xml.GetInformation(CPROJ_NODEID, element)
         'Schauen, ob der Datensatz schon geladen ist
-        found = loadcol.Item(idpers, False)
+        ' A node that already failed is not processed again either.
+        found = loadcol.Item(idpers, False) Or failcol.Item(idpers, False)
         If Not found Then
             idpn = xml.GetInformation(CPROJ_PARENTNODE, element)
             'Prüfen auf Rootdatensatz
@@ -166,13 +167,15 @@ Friend Class clsLoadProject
                         'Elternsatz existiert, aber ist noch nicht geladen, dann rekursiv laden
                         xmlelement = xml.GetFirstElement(CPROJ_HEAD & "/" & CPROJ_NODES & "/" & CPROJ_NODE & "[@" & CPROJ_NODEID & "='" & idpn & "']")
                         If Not xmlelement Is Nothing Then
-                            LoadDataNode(xml, xmlelement, loadcol, failcol)
+                            ' A parent that fails in its own load fails this node as well.
+                            ok = LoadDataNode(xml, xmlelement, loadcol, failcol) And Not failcol.Item(idpn, False)
                         Else
                             ' If the parent id is not in the file, the node is treated as a root.
                             idpn = ""
                         End If
                     End If
-
+                End If
+                If ok Then
                     'Falls Datensatz existiert, dann Daten speichern
                     [type] = CLng(Val(xml.GetInformation(CPROJ_NODETYPE, element)))
                     ' Type 7 nodes are created through the object named by BaseNodeTypeId. All

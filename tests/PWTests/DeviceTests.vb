@@ -277,6 +277,33 @@ Public Class DeviceTests
     End Sub
 
     ''' <summary>
+    ''' A driver whose catalogue entry is gone, stored after its channel and the channel's device:
+    ''' it is reported once, and the open fails, so that Save does not write over the file.
+    ''' </summary>
+    <Fact>
+    Public Sub DriverThatFailsAfterItsChildrenIsReportedOnceAndFailsTheOpen()
+        Dim strFile As String = IO.Path.Combine(NewTempFolder(), "anlage.PW3")
+        Dim main As TestMain = StartProgram()
+        Try
+            AddSensor(main)
+            Assert.True(main.Action.SaveProject(strFile))
+            Dim xml As New Xml.XmlDocument
+            xml.Load(strFile)
+            Dim lst As Xml.XmlNode = xml.SelectSingleNode("PACTwareProject/ProjectNodes")
+            Dim comm As Xml.XmlElement = CType(lst.SelectSingleNode("*[@NodeCaption='pw-comm']"), Xml.XmlElement)
+            CType(comm.FirstChild, Xml.XmlElement).SetAttribute("Data", comm.FirstChild.Attributes("Data").Value.Replace(">pw-comm<", ">pw-gone<"))
+            lst.RemoveChild(lst.SelectSingleNode("*[@NodeCaption='pw-channel' and not(@NodeId=../*/@ParentNode)]"))
+            lst.AppendChild(comm)
+            xml.Save(strFile)
+            main.Messages.Clear()
+            Assert.False(main.Action.OpenProject(strFile, PACTwareEnumSaveMode.PWSM_INTERACTIVE))
+            Assert.Equal({"Der Gerätetreiber <pw-comm> konnte nicht geladen werden!"}, main.Messages)
+        Finally
+            main.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Persistent data without a parent node, which a save cannot place in the file.
     ''' </summary>
     Private Class Orphan
