@@ -140,12 +140,18 @@ Partial Friend Class clsLoadProjectPW2
           OleDbDataAdapter("SELECT * FROM DATA ORDER BY P_ID ASC", cn)
 
         cn.Open()
-        incProggress = incProggress + 1
-        m_PWWindow.OnProgress(incProggress, text)
+        ' All rows are filled into the DataSet here, so nothing after this point needs the
+        ' connection; it is closed also when a fill fails.
+        Try
+            incProggress = incProggress + 1
+            m_PWWindow.OnProgress(incProggress, text)
 
-        ds = New DataSet
-        hParameterAdapter.Fill(ds, "PARAMETER")
-        hDataAdapter.Fill(ds, "DATA")
+            ds = New DataSet
+            hParameterAdapter.Fill(ds, "PARAMETER")
+            hDataAdapter.Fill(ds, "DATA")
+        Finally
+            cn.Close()
+        End Try
 
         hDataTable = ds.Tables("DATA")
         hParamDataTable = ds.Tables("PARAMETER")
@@ -301,8 +307,8 @@ Partial Friend Class clsLoadProjectPW2
                                         ' Char statt Bool, da sonst immer True
                                         Dim b1 As Byte
                                         ' Only the code of the first character is kept. An empty
-                                        ' DATA value makes Asc throw.
-                                        b1 = Asc(keyValue)
+                                        ' DATA value gives 0, padded with Chr(0) as above.
+                                        b1 = Asc(keyValue & Chr(0))
 
                                         rw.AddResource(CNODE_PAR_DATA + hParameterRow("NAME"), b1)
                                     Case 4
@@ -504,9 +510,6 @@ Partial Friend Class clsLoadProjectPW2
                 End If
             End If
         Next
-        ' All rows were filled into the DataSet earlier, so nothing after this point needs the
-        ' connection.
-        cn.Close()
 
         ' Listeners are notified only after all rows are processed, and each one advances progress
         ' by one step.

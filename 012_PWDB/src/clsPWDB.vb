@@ -530,7 +530,7 @@ Public Class clsPWDB
                             ActChild_1 = ActChild.FirstChild
                             Do Until ActChild_1 Is Nothing
                                 ActChild.RemoveChild(ActChild_1)
-                                ActChild_1 = ActChild_1.NextSibling
+                                ActChild_1 = ActChild.FirstChild
                             Loop
                         End If
 
