@@ -265,9 +265,70 @@ Public Class DeviceTests
             Pump()
             Assert.Equal(strSaved, ProjectText(main, tree))
             Assert.False(main.Kernel.Project.Changed)
+
+            ' A save that fails while the document is built leaves the file saved before.
+            Dim strKept As String = IO.File.ReadAllText(strFile)
+            main.Kernel.Database.AddPersistentObject(New Orphan)
+            Assert.False(main.Action.SaveProject(strFile))
+            Assert.Equal(strKept, IO.File.ReadAllText(strFile))
         Finally
             main.Close()
         End Try
     End Sub
+
+    ''' <summary>
+    ''' A driver whose catalogue entry is gone, stored after its channel and the channel's device:
+    ''' it is reported once, and the open fails, so that Save does not write over the file.
+    ''' </summary>
+    <Fact>
+    Public Sub DriverThatFailsAfterItsChildrenIsReportedOnceAndFailsTheOpen()
+        Dim strFile As String = IO.Path.Combine(NewTempFolder(), "anlage.PW3")
+        Dim main As TestMain = StartProgram()
+        Try
+            AddSensor(main)
+            Assert.True(main.Action.SaveProject(strFile))
+            Dim xml As New Xml.XmlDocument
+            xml.Load(strFile)
+            Dim lst As Xml.XmlNode = xml.SelectSingleNode("PACTwareProject/ProjectNodes")
+            Dim comm As Xml.XmlElement = CType(lst.SelectSingleNode("*[@NodeCaption='pw-comm']"), Xml.XmlElement)
+            CType(comm.FirstChild, Xml.XmlElement).SetAttribute("Data", comm.FirstChild.Attributes("Data").Value.Replace(">pw-comm<", ">pw-gone<"))
+            lst.RemoveChild(lst.SelectSingleNode("*[@NodeCaption='pw-channel' and not(@NodeId=../*/@ParentNode)]"))
+            lst.AppendChild(comm)
+            xml.Save(strFile)
+            main.Messages.Clear()
+            Assert.False(main.Action.OpenProject(strFile, PACTwareEnumSaveMode.PWSM_INTERACTIVE))
+            Assert.Equal({"Der Gerätetreiber <pw-comm> konnte nicht geladen werden!"}, main.Messages)
+        Finally
+            main.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Persistent data without a parent node, which a save cannot place in the file.
+    ''' </summary>
+    Private Class Orphan
+        Implements IPACTwareDescriptor, IPACTwarePersistentData
+        Public ReadOnly Property id As String = "orphan" Implements IPACTwareDescriptor.id
+        Public ReadOnly Property typ As PACTwareEnumObjectTyp Implements IPACTwareDescriptor.typ
+        Public ReadOnly Property ParentNode As IPACTwareDescriptor Implements IPACTwarePersistentData.ParentNode
+        Public ReadOnly Property Changed As Boolean Implements IPACTwarePersistentData.Changed
+        Public Function GetData() As String Implements IPACTwarePersistentData.GetData
+            Return "data"
+        End Function
+        Public Sub SetData(ByVal data As String) Implements IPACTwarePersistentData.SetData
+        End Sub
+        Public Function GetPersistentData(ByVal d As IPACTwareDescriptor) As String Implements IPACTwarePersistentData.GetPersistentData
+            Return ""
+        End Function
+        Public Function SetPersistentData(ByVal d As IPACTwareDescriptor, ByVal data As String) As Boolean Implements IPACTwarePersistentData.SetPersistentData
+            Return False
+        End Function
+        Public Function LockData() As Boolean Implements IPACTwarePersistentData.LockData
+            Return False
+        End Function
+        Public Function UnlockData() As Boolean Implements IPACTwarePersistentData.UnlockData
+            Return False
+        End Function
+    End Class
 
 End Class
