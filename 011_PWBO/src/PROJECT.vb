@@ -375,11 +375,13 @@ Friend Class clsProjectDownloadHelper
     End Property
     ''' <summary>
     ''' Takes the head of the queue and starts its download. Any refusal or failure ends the whole
-    ''' run: the sink is removed, Active is cleared and the progress window is unloaded.
+    ''' run: the sink is removed, the project downloads started are ended, Active is cleared and the
+    ''' progress window is unloaded.
     ''' </summary>
     Friend Function DownloadNextNode() As Boolean
         Dim childnode As PWID.IPACTwareProjectNodeInt
         Dim accepted As Boolean = False
+        Dim i As Integer
         If m_Col.Count > 0 Then
             ' Collection is 1-based. Removing item 1 gives first-in, first-out order, which is
             ' parents before their children.
@@ -424,6 +426,11 @@ Friend Class clsProjectDownloadHelper
                     childnode.RemoveEventSink(Me)
                     m_CurrentNode = Nothing
                 End If
+                ' The project downloads already started end here as well, children before their
+                ' parents.
+                For i = m_ColEndDownload.Count To 1 Step -1
+                    CType(m_ColEndDownload.Item(i), PWID.IPACTwareProjectNodeInt).EndProjectDownload()
+                Next
                 m_Active = False
                 m_Progress.PWWindow.Unload()
             End If

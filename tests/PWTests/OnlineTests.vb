@@ -141,6 +141,28 @@ Public Class OnlineTests
     End Sub
 
     ''' <summary>
+    ''' A download with the child flag that stops at a later node (its connect declined) ends the
+    ''' project download of the node that began one before.
+    ''' </summary>
+    <Fact>
+    Public Sub DownloadStoppedAtLaterNodeEndsProjectDownloadBegun()
+        Dim main As TestMain = StartProgram()
+        Try
+            Dim comm As IPACTwareProjectNode = AddSensor(main).Parents.Item(1).Parents.Item(1)
+            main.Kernel.Project.ConnectNode(Id(comm), False)
+            Dim log As New clsEventLog
+            CType(comm, IPACTwareProjectNodeInt).AddEventSink(log)
+            main.Answers.Enqueue(PACTwareEnumMessageReturn.PWMsg_Answer_No)
+            main.Kernel.Project.DownloadNode(Id(comm), True)
+            Assert.StartsWith("Der Gerätetreiber <pw-channel> ist nicht mit dem Gerät verbunden.", main.Messages.Single)
+            Assert.Equal({"Start " & Id(comm), "End " & Id(comm)}, log.Events)
+        Finally
+            main.Close()
+            PWDrivers.modSimulation.Devices.Clear()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A driver that fails to connect (its parameters gone, so it throws) is reported, and the
     ''' connect helper does not stay subscribed to its node.
     ''' </summary>

@@ -65,3 +65,61 @@ Public Module modOnline
         End Sub
     End Class
 End Module
+
+''' <summary>
+''' A listener of the project and of a node that notes what it is told: "Add refid id",
+''' "Upload id", "Download id", "Start id" and "End id" (a project download started and ended).
+''' </summary>
+Public Class clsEventLog
+    Inherits clsPWBase
+    Implements IPACTwareProjectEvents, IPACTwareProjectNodeIntEvents
+    Public Events As New List(Of String)
+
+    Public Sub OnAddProjectNode(ByVal refid As String, ByVal id As String) Implements IPACTwareProjectEvents.OnAddProjectNode
+        Events.Add("Add " & refid & " " & id)
+    End Sub
+
+    Public Sub OnUploadNode(ByVal id As String, ByVal success As Boolean) Implements IPACTwareProjectEvents.OnUploadNode
+        Events.Add("Upload " & id)
+    End Sub
+
+    Public Sub OnDownloadNode(ByVal id As String, ByVal success As Boolean) Implements IPACTwareProjectEvents.OnDownloadNode
+        Events.Add("Download " & id)
+    End Sub
+
+    Public Sub OnStartProjectDownload(ByVal nodeid As String) Implements IPACTwareProjectNodeIntEvents.OnStartProjectDownload
+        Events.Add("Start " & nodeid)
+    End Sub
+
+    Public Sub OnEndProjectDownload(ByVal nodeid As String) Implements IPACTwareProjectNodeIntEvents.OnEndProjectDownload
+        Events.Add("End " & nodeid)
+    End Sub
+
+    Public Function Valid(ByVal refid As String, ByVal parentid As String, ByVal catalogueid As String) As Boolean Implements IPACTwareProjectEvents.AddProjectNodeValid
+        Return True
+    End Function
+
+    Public Function Valid(ByVal refid As String, ByVal id As String) As Boolean Implements IPACTwareProjectEvents.RemoveProjectNodeValid
+        Return True
+    End Function
+
+    Public Function Valid(ByVal id As String) As Boolean Implements IPACTwareProjectEvents.DisconnectNodeValid
+        Return True
+    End Function
+
+    Public Sub Other(ByVal id As String) Implements IPACTwareProjectEvents.OnConnectNode, IPACTwareProjectEvents.OnDisconnectNode, IPACTwareProjectEvents.OnProjectNameChanged,
+        IPACTwareProjectNodeIntEvents.OnConnect, IPACTwareProjectNodeIntEvents.OnDisConnect, IPACTwareProjectNodeIntEvents.OnDownload, IPACTwareProjectNodeIntEvents.OnUpload, IPACTwareProjectNodeIntEvents.OnTerminateApplication
+    End Sub
+
+    Public Sub Other(ByVal id As String, ByVal value As Boolean) Implements IPACTwareProjectEvents.OnSaveProjectNode
+    End Sub
+
+    Public Sub Other(ByVal refid As String, ByVal id As String) Implements IPACTwareProjectEvents.OnRemoveProjectNode
+    End Sub
+
+    Public Sub Other(ByVal id As String, ByVal newparentid As String, ByVal oldparentid As String) Implements IPACTwareProjectEvents.OnMoveProjectNode
+    End Sub
+
+    Public Sub Other(ByVal changed As Boolean) Implements IPACTwareProjectEvents.OnChanged
+    End Sub
+End Class
