@@ -559,17 +559,16 @@ Friend Class clsProjectDownloadHelper
             If Not m_CurrentNode Is Nothing Then
                 If nodeid = CType(m_CurrentNode, PWID.IPACTwareDescriptor).id Then
                     CType(m_CurrentNode, PWID.IPACTwareProjectNodeInt).RemoveEventSink(Me)
+                    ' Observers get OnDownloadNode for every node, the last one too.
+                    c = (CType(PWBO.Project, clsProject)).CallbackCol
+                    For i = 1 To c.Count
+                        cb = c.Item(i, Nothing)
+                        cb.OnDownloadNode(CType(m_CurrentNode, PWID.IPACTwareDescriptor).id, True)
+                    Next
                     If accept AndAlso m_Col.Count = 0 Then
                         accept = False
                     End If
-                    ' Observers get OnDownloadNode only while more nodes remain queued. When the
-                    ' last node reports, the run ends without this notification.
                     If accept Then
-                        c = (CType(PWBO.Project, clsProject)).CallbackCol
-                        For i = 1 To c.Count
-                            cb = c.Item(i, Nothing)
-                            cb.OnDownloadNode(CType(m_CurrentNode, PWID.IPACTwareDescriptor).id, True)
-                        Next
                         DownloadNextNode()
                     Else
                         ' Project downloads are ended in reverse order of starting, so children

@@ -280,19 +280,20 @@ Friend Class clsProjectUploadHelper
                 ' start another upload.
                 CType(m_CurrentNode, PWID.IPACTwareProjectNodeInt).RemoveEventSink(Me)
 
+                ' Every uploaded node is announced, the last one too.
+                Dim col As PWUtil.clsCollection = CType(PWBO.Project, clsProject).CallbackCol
+                Dim index As Integer
+                Dim pin As PWID.IPACTwareProjectEvents
+                For index = 1 To CInt(col.Count)
+                    pin = CType(col.Item(index, Nothing), PWID.IPACTwareProjectEvents)
+                    pin.OnUploadNode(CType(m_CurrentNode, PWID.IPACTwareDescriptor).id, True)
+                Next
+
                 If (childok) AndAlso (m_Col.Count = 0) Then
                     childok = False
                 End If
 
                 If (childok) Then
-                    Dim col As PWUtil.clsCollection = CType(PWBO.Project, clsProject).CallbackCol
-                    Dim index As Integer
-                    Dim pin As PWID.IPACTwareProjectEvents
-                    For index = 1 To CInt(col.Count)
-                        pin = CType(col.Item(index, Nothing), PWID.IPACTwareProjectEvents)
-                        pin.OnUploadNode(CType(m_CurrentNode, PWID.IPACTwareDescriptor).id, True)
-                    Next
-
                     '--- Prozessabbild vom Gerät laden
 
                     uploadNextNode()

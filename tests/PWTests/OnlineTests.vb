@@ -27,9 +27,13 @@ Public Class OnlineTests
         Try
             Dim sensor As IPACTwareProjectNode = AddSensor(main)
             main.Kernel.Project.ConnectNode(Id(sensor), False)
+            Dim log As New clsEventLog
+            main.Kernel.Project.AddEventSink(log)
             Assert.True(main.Kernel.Project.UploadNode(Id(sensor), False))
             Assert.Equal(1.25, sensor.ObjectPointer.Parameter.Item("Value").value)
             Assert.Equal(PACTwareEnumNodeChangeState.PWNodeChange_Changed, sensor.ChangeState)
+            ' The project's listeners hear of the upload, also of a single node's.
+            Assert.Equal({"Upload " & Id(sensor)}, log.Events)
         Finally
             main.Close()
             PWDrivers.modSimulation.Devices.Clear()
@@ -58,8 +62,11 @@ Public Class OnlineTests
             grid.EditingControl.Text = "PT 200"
             grid.EndEdit()
             Assert.Equal("PT 200", sensor.ObjectPointer.Parameter.Item("Tag").value)
+            Dim log As New clsEventLog
+            main.Kernel.Project.AddEventSink(log)
             Assert.True(main.Kernel.Project.DownloadNode(Id(sensor), False))
             Assert.Equal("PT 200", PWDrivers.modSimulation.Devices("pw-sensor:1")("Tag"))
+            Assert.Equal({"Download " & Id(sensor)}, log.Events)
         Finally
             main.Close()
             PWDrivers.modSimulation.Devices.Clear()
