@@ -410,11 +410,14 @@ Public Class clsProject
 
             If success Then
                 If clipboardid = "" Then
-                    ' Example: parentid "P1", catalogue id "C7" and refid "W3" give
+                    ' Example: parent "P1", catalogue id "C7" and refid "W3" give
                     ' "P1|C7|W3". OnCreateNode matches on the first two fields to recover
-                    ' "W3". It uses the original parentid, not an ancestor picked by the climb
-                    ' above.
-                    sRefID = parentid & "|" & nodeid & "|" & refid
+                    ' "W3". The parent is the one the climb above picked, under which the node
+                    ' is created.
+                    If Not parentnodeobject Is Nothing Then
+                        parentid_local = CType(parentnodeobject, PWID.IPACTwareDescriptor).id
+                    End If
+                    sRefID = parentid_local & "|" & nodeid & "|" & refid
                     Me.m_AddRefIdCol.Add(sRefID, Nothing, Nothing, Nothing)
                     success = catalogueobject.DeviceObject.CreateNode(parentnodeobject, clipboardnode, catalogueobject)
 
@@ -424,7 +427,7 @@ Public Class clsProject
                         ' parent and then the catalogue field.
                         For i = m_AddRefIdCol.Count To 1 Step -1
                             sRefID = m_AddRefIdCol.Item(i, Nothing)
-                            If parentid = clsStringUtil.NextString(sRefID, "|", "", False) Then
+                            If parentid_local = clsStringUtil.NextString(sRefID, "|", "", False) Then
                                 If nodeid = clsStringUtil.NextString(sRefID, "|", "", False) Then
                                     m_AddRefIdCol.Remove(i)
                                     Exit For

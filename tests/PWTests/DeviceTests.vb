@@ -105,9 +105,13 @@ Public Class DeviceTests
             Assert.Same(channels(1), NodesOf(main, "pw-valve")(0).Parents.Item(1))
             Assert.Equal("HOST PC|  pw-comm|    [ * ] pw-channel|      pw-sensor|    [ * ] pw-channel|      pw-valve", TreeText(tree))
 
-            ' Under a field device the entry goes to the nearest parent that takes it.
+            ' Under a field device the entry goes to the nearest parent that takes it; the view's
+            ' reference comes back with the new node.
+            Dim log As New clsEventLog
+            main.Kernel.Project.AddEventSink(log)
             AddEntry(lsv, tree, NodesOf(main, "pw-sensor")(0), "pw-valve")
             Assert.Same(channels(0), NodesOf(main, "pw-valve")(1).Parents.Item(1))
+            Assert.Matches("^Add \{[0-9A-F-]{36}\} " & Text.RegularExpressions.Regex.Escape(Id(NodesOf(main, "pw-valve")(1))) & "$", log.Events.Single)
 
             ' No parent up to the root takes a field device under the communication driver.
             AddEntry(lsv, tree, NodesOf(main, "pw-comm")(0), "pw-sensor")
