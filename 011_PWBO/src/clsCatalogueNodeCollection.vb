@@ -87,7 +87,8 @@ Public Class clsCatalogueNodeCollection
             Cntr = 0
             Do While Not CNEl Is Nothing
                 Cntr += 1
-                SetState(Cntr, "")
+                ' A cancel in the progress window ends the load with the nodes read so far.
+                If Not SetState(Cntr, "") Then Exit Do
                 DevID = m_Xml.GetInformationByElement(CNEl, CXML_DEVICEOBJECTID)
                 ' An unknown device id skips this entry instead of ending the whole load.
                 Try
@@ -232,8 +233,9 @@ Public Class clsCatalogueNodeCollection
             erg = (ver = CCATALOGUE_VERSION)
         End If
         If erg = True Then
-            ver = PWPOUiKernel.ShowProgressWindow(Me, "Lade Gerätekatalog")
+            ' Set before the window shows, so that it cannot close while ReadCatalogue runs.
             m_LoadStarted = True
+            ver = PWPOUiKernel.ShowProgressWindow(Me, "Lade Gerätekatalog")
             erg = (ver <> "")
         End If
         ' ReadCatalogue reads m_Xml, so the read has to finish within ShowProgressWindow, before

@@ -69,6 +69,61 @@ Public Class DeviceTests
                          End Sub)
     End Sub
 
+    ''' <summary>
+    ''' The progress window of the catalogue's load stays open while the file is read; closed by
+    ''' hand, it stops the load (here before the first entry) and closes once the load has ended.
+    ''' </summary>
+    <Fact>
+    Public Sub CatalogueLoadStopsWhenItsWindowIsClosedByHand()
+        KeepingCatalogue(Sub(key)
+                             CatalogueAtStart()
+                             Dim main As New ClosingLoadMain
+                             WhenShown(Of PWUA.ctrlUserLogin)(Sub(c) Login(c, "Administrator", PWSetup.modSetup.CADMINPASSWORD))
+                             main.Show()
+                             Try
+                                 Assert.True(main.StayedOpen)
+                                 Assert.Equal(0, main.Kernel.Catalogue.Count)
+                                 Assert.True(CType(main.Kernel.Catalogue, IPACTwareWindowEvents).UnloadValid(Nothing))
+                             Finally
+                                 main.Close()
+                             End Try
+                         End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' A main window that closes the progress window of the catalogue's load by hand as soon as the
+    ''' load has begun; StayedOpen tells whether the window was still open right after.
+    ''' </summary>
+    Private Class ClosingLoadMain
+        Inherits TestMain
+        Implements IPACTwareWindowEvents
+        Public StayedOpen As Boolean
+        Private m_Load As IPACTwareWindowEvents
+
+        Public Overrides Function ShowProgressWindow(ByVal sink As IPACTwareWindowEvents, ByVal title As String) As String
+            If title <> "Lade Gerätekatalog" Then Return MyBase.ShowProgressWindow(sink, title)
+            m_Load = sink
+            Return MyBase.ShowProgressWindow(Me, title)
+        End Function
+
+        Private Sub Loading(ByVal wnd As IPACTwareWindow) Implements IPACTwareWindowEvents.OnLoad
+            Dim frm As Form = Application.OpenForms.Cast(Of Form).Last(Function(f) f.Controls.OfType(Of ProgressBar).Any)
+            frm.BeginInvoke(New MethodInvoker(Sub()
+                                                  frm.Close()
+                                                  StayedOpen = frm.Visible
+                                              End Sub))
+            m_Load.OnLoad(wnd)
+        End Sub
+
+        Private Sub Unloading(ByVal wnd As IPACTwareWindow) Implements IPACTwareWindowEvents.OnUnload
+            m_Load.OnUnload(wnd)
+        End Sub
+
+        Private Function UnloadValid(ByVal wnd As IPACTwareWindow) As Boolean Implements IPACTwareWindowEvents.UnloadValid
+            Return m_Load.UnloadValid(wnd)
+        End Function
+    End Class
+
     <Fact>
     Public Sub ScanListsDriversThatAreMissingOrHaveNoClassUnderTheirOwnNames()
         KeepingCatalogue(Sub(key)
