@@ -431,6 +431,8 @@ Friend Class clsProjectDownloadHelper
                 For i = m_ColEndDownload.Count To 1 Step -1
                     CType(m_ColEndDownload.Item(i), PWID.IPACTwareProjectNodeInt).EndProjectDownload()
                 Next
+                ' Not everything was downloaded, so Download reports False as after a cancel.
+                m_Cancel = True
                 m_Active = False
                 m_Progress.PWWindow.Unload()
             End If
@@ -525,6 +527,7 @@ Friend Class clsProjectDownloadHelper
             ' The first node is started here. The remaining nodes are started one by one from
             ' OnDownload.
             cancel = helper.DownloadNextNode
+            DownloadCallback = cancel
         End If
 
     End Function
@@ -623,7 +626,8 @@ Friend Class clsProjectDownloadHelper
     End Sub
     ''' <summary>
     ''' Downloading the whole project (empty id) requires childflag. Without it nothing starts and
-    ''' the result is False. A user cancel also makes the result False.
+    ''' the result is False. A user cancel, or a node that refuses or fails, also makes the result
+    ''' False.
     ''' </summary>
     Friend Function Download(ByVal childflag As Boolean) As Boolean
         Dim col As PWID.IPACTwareProjectNodeCollection

@@ -74,6 +74,8 @@ Friend Class clsProjectUploadHelper
                     nodeobj.RemoveEventSink(Me)
                     m_CurrentNode = Nothing
                 End If
+                ' Not everything was uploaded, so Upload reports False as after a cancel.
+                m_Cancel = True
 
                 m_Active = False
                 m_Progress.PWWindow.Unload()
@@ -341,7 +343,8 @@ Friend Class clsProjectUploadHelper
                 retval = True
             End If
         End If
-        ' The result is False whenever the user cancelled, even if the progress action started.
+        ' The result is False whenever the user cancelled or a node stopped the batch, even if the
+        ' progress action started.
         Upload = retval And Not m_Cancel
     End Function
 
