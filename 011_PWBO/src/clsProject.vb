@@ -458,6 +458,7 @@ Public Class clsProject
                             childIDCol.Add(childID, CType(clipboardnode, PWID.IPACTwareDescriptor).id, Nothing, Nothing)
                         Else
                             ShowMessage(201, PWID.PACTwareEnumMessageTypes.Error, 0, clipboardnode.CatalogueObject.Name)
+                            success = False
                             Exit For
                         End If
                     Next
