@@ -229,6 +229,8 @@ Friend Class clsProjectDisconnectHelper
 
             result = helper.DisconnectNextNode()
 
+            Return result
+
         End If
 
     End Function

@@ -61,6 +61,7 @@ Friend Class clsProjectRemoveNodeHelper
 
             obj.Progress.SetState(1, "")
             retval = obj.RemoveNextNode()
+            Return retval
 
         End If
 
