@@ -157,10 +157,6 @@ Public Class clsCatalogueNodeCollection
         Dim Varlet As XmlElement
         Dim data As String
         Desc = PWBO
-        ' Passing Nothing as the encoding makes the writer use UTF-8.
-        Dim xw As New XmlTextWriter(PACTware.Path & "PACTWARE.CAT", Nothing)
-        xw.Formatting = Formatting.Indented
-        xw.Indentation = 2
         variables = xdoc.CreateElement(CCAT_ROOT)
         xdoc.AppendChild(variables)
         sect = xdoc.CreateElement(CCAT_MAIN)
@@ -210,6 +206,12 @@ Public Class clsCatalogueNodeCollection
             sect.AppendChild(Varlet)
         Next
 
+        ' The file is opened only once the whole document is built, so a node that throws above
+        ' leaves it neither open nor emptied.
+        ' Passing Nothing as the encoding makes the writer use UTF-8.
+        Dim xw As New XmlTextWriter(PACTware.Path & "PACTWARE.CAT", Nothing)
+        xw.Formatting = Formatting.Indented
+        xw.Indentation = 2
         xdoc.Save(xw)
         xw.Close()
     End Sub
