@@ -436,6 +436,10 @@ Friend Class clsProjectDownloadHelper
                 m_Active = False
                 m_Progress.PWWindow.Unload()
             End If
+        Else
+            ' Nothing queued at the start (an empty project): the run ends at once.
+            m_Active = False
+            m_Progress.PWWindow.Unload()
         End If
         Return accepted
     End Function

@@ -18,7 +18,7 @@ Friend Class clsProjectUploadHelper
     ''' <summary>
     ''' Takes the first queued node, so nodes run in queue order. Each node advances progress twice:
     ''' once before connecting and once before uploading. With an empty queue it returns False and
-    ''' leaves progress and dialog untouched.
+    ''' closes the dialog.
     ''' </summary>
     Friend Function uploadNextNode() As Boolean
         Dim retval As Boolean = False
@@ -82,6 +82,10 @@ Friend Class clsProjectUploadHelper
 
             End If
 
+        Else
+            ' Nothing queued at the start (an empty project): the batch ends at once.
+            m_Active = False
+            m_Progress.PWWindow.Unload()
         End If
 
         uploadNextNode = retval
