@@ -375,11 +375,13 @@ Friend Class clsProjectDownloadHelper
     End Property
     ''' <summary>
     ''' Takes the head of the queue and starts its download. Any refusal or failure ends the whole
-    ''' run: the sink is removed, Active is cleared and the progress window is unloaded.
+    ''' run: the sink is removed, the project downloads started are ended, Active is cleared and the
+    ''' progress window is unloaded.
     ''' </summary>
     Friend Function DownloadNextNode() As Boolean
         Dim childnode As PWID.IPACTwareProjectNodeInt
         Dim accepted As Boolean = False
+        Dim i As Integer
         If m_Col.Count > 0 Then
             ' Collection is 1-based. Removing item 1 gives first-in, first-out order, which is
             ' parents before their children.
@@ -424,9 +426,20 @@ Friend Class clsProjectDownloadHelper
                     childnode.RemoveEventSink(Me)
                     m_CurrentNode = Nothing
                 End If
+                ' The project downloads already started end here as well, children before their
+                ' parents.
+                For i = m_ColEndDownload.Count To 1 Step -1
+                    CType(m_ColEndDownload.Item(i), PWID.IPACTwareProjectNodeInt).EndProjectDownload()
+                Next
+                ' Not everything was downloaded, so Download reports False as after a cancel.
+                m_Cancel = True
                 m_Active = False
                 m_Progress.PWWindow.Unload()
             End If
+        Else
+            ' Nothing queued at the start (an empty project): the run ends at once.
+            m_Active = False
+            m_Progress.PWWindow.Unload()
         End If
         Return accepted
     End Function
@@ -518,6 +531,7 @@ Friend Class clsProjectDownloadHelper
             ' The first node is started here. The remaining nodes are started one by one from
             ' OnDownload.
             cancel = helper.DownloadNextNode
+            DownloadCallback = cancel
         End If
 
     End Function
@@ -552,17 +566,16 @@ Friend Class clsProjectDownloadHelper
             If Not m_CurrentNode Is Nothing Then
                 If nodeid = CType(m_CurrentNode, PWID.IPACTwareDescriptor).id Then
                     CType(m_CurrentNode, PWID.IPACTwareProjectNodeInt).RemoveEventSink(Me)
+                    ' Observers get OnDownloadNode for every node, the last one too.
+                    c = (CType(PWBO.Project, clsProject)).CallbackCol
+                    For i = 1 To c.Count
+                        cb = c.Item(i, Nothing)
+                        cb.OnDownloadNode(CType(m_CurrentNode, PWID.IPACTwareDescriptor).id, True)
+                    Next
                     If accept AndAlso m_Col.Count = 0 Then
                         accept = False
                     End If
-                    ' Observers get OnDownloadNode only while more nodes remain queued. When the
-                    ' last node reports, the run ends without this notification.
                     If accept Then
-                        c = (CType(PWBO.Project, clsProject)).CallbackCol
-                        For i = 1 To c.Count
-                            cb = c.Item(i, Nothing)
-                            cb.OnDownloadNode(CType(m_CurrentNode, PWID.IPACTwareDescriptor).id, True)
-                        Next
                         DownloadNextNode()
                     Else
                         ' Project downloads are ended in reverse order of starting, so children
@@ -617,7 +630,8 @@ Friend Class clsProjectDownloadHelper
     End Sub
     ''' <summary>
     ''' Downloading the whole project (empty id) requires childflag. Without it nothing starts and
-    ''' the result is False. A user cancel also makes the result False.
+    ''' the result is False. A user cancel, or a node that refuses or fails, also makes the result
+    ''' False.
     ''' </summary>
     Friend Function Download(ByVal childflag As Boolean) As Boolean
         Dim col As PWID.IPACTwareProjectNodeCollection

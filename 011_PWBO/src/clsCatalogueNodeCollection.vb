@@ -87,7 +87,8 @@ Public Class clsCatalogueNodeCollection
             Cntr = 0
             Do While Not CNEl Is Nothing
                 Cntr += 1
-                SetState(Cntr, "")
+                ' A cancel in the progress window ends the load with the nodes read so far.
+                If Not SetState(Cntr, "") Then Exit Do
                 DevID = m_Xml.GetInformationByElement(CNEl, CXML_DEVICEOBJECTID)
                 ' An unknown device id skips this entry instead of ending the whole load.
                 Try
@@ -156,10 +157,6 @@ Public Class clsCatalogueNodeCollection
         Dim Varlet As XmlElement
         Dim data As String
         Desc = PWBO
-        ' Passing Nothing as the encoding makes the writer use UTF-8.
-        Dim xw As New XmlTextWriter(PACTware.Path & "PACTWARE.CAT", Nothing)
-        xw.Formatting = Formatting.Indented
-        xw.Indentation = 2
         variables = xdoc.CreateElement(CCAT_ROOT)
         xdoc.AppendChild(variables)
         sect = xdoc.CreateElement(CCAT_MAIN)
@@ -209,6 +206,12 @@ Public Class clsCatalogueNodeCollection
             sect.AppendChild(Varlet)
         Next
 
+        ' The file is opened only once the whole document is built, so a node that throws above
+        ' leaves it neither open nor emptied.
+        ' Passing Nothing as the encoding makes the writer use UTF-8.
+        Dim xw As New XmlTextWriter(PACTware.Path & "PACTWARE.CAT", Nothing)
+        xw.Formatting = Formatting.Indented
+        xw.Indentation = 2
         xdoc.Save(xw)
         xw.Close()
     End Sub
@@ -232,8 +235,9 @@ Public Class clsCatalogueNodeCollection
             erg = (ver = CCATALOGUE_VERSION)
         End If
         If erg = True Then
-            ver = PWPOUiKernel.ShowProgressWindow(Me, "Lade Gerätekatalog")
+            ' Set before the window shows, so that it cannot close while ReadCatalogue runs.
             m_LoadStarted = True
+            ver = PWPOUiKernel.ShowProgressWindow(Me, "Lade Gerätekatalog")
             erg = (ver <> "")
         End If
         ' ReadCatalogue reads m_Xml, so the read has to finish within ShowProgressWindow, before

@@ -18,7 +18,7 @@ Friend Class clsProjectUploadHelper
     ''' <summary>
     ''' Takes the first queued node, so nodes run in queue order. Each node advances progress twice:
     ''' once before connecting and once before uploading. With an empty queue it returns False and
-    ''' leaves progress and dialog untouched.
+    ''' closes the dialog.
     ''' </summary>
     Friend Function uploadNextNode() As Boolean
         Dim retval As Boolean = False
@@ -74,12 +74,18 @@ Friend Class clsProjectUploadHelper
                     nodeobj.RemoveEventSink(Me)
                     m_CurrentNode = Nothing
                 End If
+                ' Not everything was uploaded, so Upload reports False as after a cancel.
+                m_Cancel = True
 
                 m_Active = False
                 m_Progress.PWWindow.Unload()
 
             End If
 
+        Else
+            ' Nothing queued at the start (an empty project): the batch ends at once.
+            m_Active = False
+            m_Progress.PWWindow.Unload()
         End If
 
         uploadNextNode = retval
@@ -280,19 +286,20 @@ Friend Class clsProjectUploadHelper
                 ' start another upload.
                 CType(m_CurrentNode, PWID.IPACTwareProjectNodeInt).RemoveEventSink(Me)
 
+                ' Every uploaded node is announced, the last one too.
+                Dim col As PWUtil.clsCollection = CType(PWBO.Project, clsProject).CallbackCol
+                Dim index As Integer
+                Dim pin As PWID.IPACTwareProjectEvents
+                For index = 1 To CInt(col.Count)
+                    pin = CType(col.Item(index, Nothing), PWID.IPACTwareProjectEvents)
+                    pin.OnUploadNode(CType(m_CurrentNode, PWID.IPACTwareDescriptor).id, True)
+                Next
+
                 If (childok) AndAlso (m_Col.Count = 0) Then
                     childok = False
                 End If
 
                 If (childok) Then
-                    Dim col As PWUtil.clsCollection = CType(PWBO.Project, clsProject).CallbackCol
-                    Dim index As Integer
-                    Dim pin As PWID.IPACTwareProjectEvents
-                    For index = 1 To CInt(col.Count)
-                        pin = CType(col.Item(index, Nothing), PWID.IPACTwareProjectEvents)
-                        pin.OnUploadNode(CType(m_CurrentNode, PWID.IPACTwareDescriptor).id, True)
-                    Next
-
                     '--- Prozessabbild vom Gerät laden
 
                     uploadNextNode()
@@ -340,7 +347,8 @@ Friend Class clsProjectUploadHelper
                 retval = True
             End If
         End If
-        ' The result is False whenever the user cancelled, even if the progress action started.
+        ' The result is False whenever the user cancelled or a node stopped the batch, even if the
+        ' progress action started.
         Upload = retval And Not m_Cancel
     End Function
 

@@ -27,9 +27,13 @@ Public Class OnlineTests
         Try
             Dim sensor As IPACTwareProjectNode = AddSensor(main)
             main.Kernel.Project.ConnectNode(Id(sensor), False)
+            Dim log As New clsEventLog
+            main.Kernel.Project.AddEventSink(log)
             Assert.True(main.Kernel.Project.UploadNode(Id(sensor), False))
             Assert.Equal(1.25, sensor.ObjectPointer.Parameter.Item("Value").value)
             Assert.Equal(PACTwareEnumNodeChangeState.PWNodeChange_Changed, sensor.ChangeState)
+            ' The project's listeners hear of the upload, also of a single node's.
+            Assert.Equal({"Upload " & Id(sensor)}, log.Events)
         Finally
             main.Close()
             PWDrivers.modSimulation.Devices.Clear()
@@ -58,8 +62,11 @@ Public Class OnlineTests
             grid.EditingControl.Text = "PT 200"
             grid.EndEdit()
             Assert.Equal("PT 200", sensor.ObjectPointer.Parameter.Item("Tag").value)
+            Dim log As New clsEventLog
+            main.Kernel.Project.AddEventSink(log)
             Assert.True(main.Kernel.Project.DownloadNode(Id(sensor), False))
             Assert.Equal("PT 200", PWDrivers.modSimulation.Devices("pw-sensor:1")("Tag"))
+            Assert.Equal({"Download " & Id(sensor)}, log.Events)
         Finally
             main.Close()
             PWDrivers.modSimulation.Devices.Clear()
@@ -134,6 +141,28 @@ Public Class OnlineTests
             Assert.Equal({question}, main.Messages)
             Assert.Equal(answer = PACTwareEnumMessageReturn.PWMsg_Answer_No, blnDone)
             Assert.Equal(state, CInt(Node(main, caption).OnlineState))
+        Finally
+            main.Close()
+            PWDrivers.modSimulation.Devices.Clear()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A download with the child flag that stops at a later node (its connect declined) ends the
+    ''' project download of the node that began one before.
+    ''' </summary>
+    <Fact>
+    Public Sub DownloadStoppedAtLaterNodeEndsProjectDownloadBegun()
+        Dim main As TestMain = StartProgram()
+        Try
+            Dim comm As IPACTwareProjectNode = AddSensor(main).Parents.Item(1).Parents.Item(1)
+            main.Kernel.Project.ConnectNode(Id(comm), False)
+            Dim log As New clsEventLog
+            CType(comm, IPACTwareProjectNodeInt).AddEventSink(log)
+            main.Answers.Enqueue(PACTwareEnumMessageReturn.PWMsg_Answer_No)
+            main.Kernel.Project.DownloadNode(Id(comm), True)
+            Assert.StartsWith("Der Gerätetreiber <pw-channel> ist nicht mit dem Gerät verbunden.", main.Messages.Single)
+            Assert.Equal({"Start " & Id(comm), "End " & Id(comm)}, log.Events)
         Finally
             main.Close()
             PWDrivers.modSimulation.Devices.Clear()
