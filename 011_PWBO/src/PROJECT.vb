@@ -260,6 +260,7 @@ Public Class clsProjectNodeClipboard
     Public Function UnlockData() As Boolean Implements PWID.IPACTwareProjectNode.UnlockData
         Try
             TraceIn()
+            UnlockData = True
             TraceOut(Nothing)
         Catch ex As Exception
             ShowExeption(ex)
