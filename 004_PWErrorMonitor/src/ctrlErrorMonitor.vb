@@ -256,7 +256,9 @@ Partial Public Class ctrlErrorMonitor
         Next i
 
 checkerror:
-        ' Closing may fail if the open itself failed; that error is ignored.
+        ' A failure while opening or writing is reported. Closing may fail if the open itself
+        ' failed; that error is ignored.
+        If Err.Number <> 0 Then ShowExeption(Err.GetException())
         On Error Resume Next
 
         FileClose(mh)

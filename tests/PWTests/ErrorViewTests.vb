@@ -80,7 +80,8 @@ Public Class ErrorViewTests
     End Sub
 
     ''' <summary>
-    ''' Each listed entry: number, date and source on one line, its text indented below.
+    ''' Each listed entry: number, date and source on one line, its text indented below. A file
+    ''' that cannot be written is reported as an error.
     ''' </summary>
     <Fact>
     Public Sub SaveWritesListedEntries()
@@ -95,6 +96,9 @@ Public Class ErrorViewTests
             Click(errlist, "btSave")
             Dim item As ListViewItem = Find(Of ListView)(errlist, "lsvData").Items(0)
             Assert.Equal("0001 " & item.SubItems(1).Text & " " & item.SubItems(2).Text & vbCrLf & "    Zeile A" & vbCrLf & "    Zeile B" & vbCrLf, IO.File.ReadAllText(strFile))
+            WhenFileDialog(IO.Path.Combine(IO.Path.GetDirectoryName(strFile), "fehlt", "fehler.LOG"))
+            Click(errlist, "btSave")
+            Assert.Contains("ctrlErrorMonitor->btSave_Click", CType(main.Kernel, IPACTwareErrorHandler).ErrorItem(2).Description)
         Finally
             main.Close()
             tmr.Dispose()
