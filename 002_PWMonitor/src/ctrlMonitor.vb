@@ -142,11 +142,11 @@ Public Class ctrlMonitor
         ' select text end
         selectionStart = rtfComm.TextLength
         rtfComm.Select(selectionStart, 0)
-        rtfComm.Focus()
         rtfComm.SelectionColor = color
         ' The source prefix is padded or cut to exactly CPREFIXLEN (12) characters. For example,
         ' "Log: " gets 7 trailing spaces, and a 20-character name loses its last 8.
         rtfComm.SelectedText = Mid(prefix & Space(CPREFIXLEN), 1, CPREFIXLEN) & data & vbCrLf
+        rtfComm.ScrollToCaret()
         ' Once the text passes BUFSIZE (160000) characters, the first 10000 are removed. The cut
         ' can fall mid-line.
         If (rtfComm.TextLength > BUFSIZE) Then

@@ -37,8 +37,12 @@ Public Class TraceMonitorTests
         Dim main As TestMain = StartProgram()
         Try
             Dim monitor As PWMonitor.ctrlMonitor = OpenView(Of PWMonitor.ctrlMonitor)(main, "Tracemonitor")
+            Dim btSave As Button = Find(Of Button)(monitor, "btSave")
+            btSave.Focus()
             ClickMenu(main, "Datei", "Neu")
             Assert.Contains("+clsPACTwareAction->NewProject", Output(monitor))
+            ' The lines are written without taking the focus from where the user works.
+            Assert.True(btSave.Focused)
         Finally
             main.Close()
         End Try
