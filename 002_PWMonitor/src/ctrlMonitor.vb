@@ -102,9 +102,9 @@ Public Class ctrlMonitor
         first = False
         While True
             line = clsStringUtil.NextString(rest, vbCrLf, "", False)
-            ' An empty line ends the loop, so any text after a blank line in the description is
-            ' not shown.
-            If (line = "") Then Exit While
+            ' An empty line ends the loop only at the end of the description; a blank line inside
+            ' it is shown.
+            If (line = "") And (rest = "") Then Exit While
 
             Call OutputData(src, line, q)
 
@@ -291,7 +291,7 @@ Public Class ctrlMonitor
         End If
         fileName = comdlgSave.FileName
 
-        ' From here on, any error closes the file and is swallowed without a message.
+        ' From here on, any error closes the file and is reported.
         On Error GoTo Err_Cleanup
 
         ftarget = FreeFile()
@@ -303,6 +303,7 @@ Public Class ctrlMonitor
         FileClose(ftarget)
         Exit Sub
 Err_Cleanup:
+        ShowExeption(Err.GetException())
         On Error Resume Next
 
         FileClose(ftarget)
