@@ -53,7 +53,7 @@ Module modDebug
             Dim mb As System.Reflection.MethodBase = st.GetMethod
 
             ' ShowData also writes this line to the logbook as an error.
-            ShowData(PROT_ERROR, Space(m_StackDepth) & "ERROR: " & exp.Message)
+            ShowData(PROT_ERROR, "ERROR: " & exp.Message)
             '--- handle exception
             If Not modGlobalVariables.PWBOError Is Nothing Then
                 Try

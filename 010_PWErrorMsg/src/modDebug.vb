@@ -56,7 +56,7 @@ Friend Module modDebug
             thisStack = New StackFrame(1) 'get the method that has called me
             hasPWDebug = True
             thisMethod = thisStack.GetMethod
-            ShowData(PROT_ERROR, Space(m_StackDepth) & "ERROR: " & exp.Message)
+            ShowData(PROT_ERROR, "ERROR: " & exp.Message)
             If PWBOError IsNot Nothing Then
                 Try
                     PWBOError.Add(m_DebugClass, _
