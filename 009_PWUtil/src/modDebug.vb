@@ -24,7 +24,7 @@ Public Module modDebug
 			                    "METHOD: " & caller.ReflectedType.Name & "->" & caller.Name & vbNewLine & _
 			                    "ERROR : " & exp.ToString
 
-			Call ShowData(PROT_ERROR, Space(m_StackDepth) & "ERROR: " & exp.Message)
+			Call ShowData(PROT_ERROR, "ERROR: " & exp.Message)
 			If PWBOError Is Nothing Then
 				Trace.WriteLine(msg)
 			Else

@@ -31,7 +31,7 @@ Friend Module modDebug
                                    "ERROR : " & exp.ToString
             Dim blnWritten As Boolean = False
 
-            Call ShowData(PROT_ERROR, Space(m_StackDepth) & "ERROR: " & exp.Message)
+            Call ShowData(PROT_ERROR, "ERROR: " & exp.Message)
 
             If Not PWBOError Is Nothing Then
                 Try

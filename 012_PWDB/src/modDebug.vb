@@ -56,7 +56,7 @@ Module modDebug
             Dim bWritten As Boolean = True
             Dim caller As MethodBase = frame.GetMethod
 
-            Call ShowData(modDebug.PROT_ERROR, Space(m_StackDepth) & "ERROR: " & exp.Message)
+            Call ShowData(modDebug.PROT_ERROR, "ERROR: " & exp.Message)
 
             If Not PWBOError Is Nothing Then
                 Try
