@@ -28,18 +28,13 @@ Public Class clsInifile
                     ByVal nSize As Integer, ByVal lpFileName As String) As Integer
         Dim lines As New List(Of String)
         Dim value As String = lpDefault
-        Dim i As Integer = FindKey(lpApplicationName, lpKeyName, lpFileName, lines)
+        Dim keys As New List(Of String)
+        Dim i As Integer = FindKey(lpApplicationName, lpKeyName, lpFileName, lines, keys)
         If lpKeyName Is Nothing Then
             ' Without a key the section's key names are listed, each ended by a null.
-            Dim inSection As Boolean = False
             value = ""
-            For Each line As String In lines
-                line = Trim(line)
-                If line.StartsWith("[") Then
-                    inSection = (String.Compare(line, "[" & lpApplicationName & "]", True) = 0)
-                ElseIf inSection And InStr(line, "=") > 0 Then
-                    value = value & Trim(Left(line, InStr(line, "=") - 1)) & Chr(0)
-                End If
+            For Each name As String In keys
+                value = value & name & Chr(0)
             Next
         ElseIf i >= 0 Then
             value = Trim(Mid(lines(i), InStr(lines(i), "=") + 1))
@@ -52,8 +47,9 @@ Public Class clsInifile
     ''' <summary>
     ''' Reads the file into lines and returns the index of the key's line; else -1 where the section
     ''' is missing, or -(n + 2) where the key is missing and a new key line belongs at index n.
+    ''' keys, where given, receives the names of the section's keys passed before that.
     ''' </summary>
-    Private Shared Function FindKey(ByVal section As String, ByVal key As String, ByVal file As String, ByVal lines As List(Of String)) As Integer
+    Private Shared Function FindKey(ByVal section As String, ByVal key As String, ByVal file As String, ByVal lines As List(Of String), Optional ByVal keys As List(Of String) = Nothing) As Integer
         Dim intRet As Integer = -1
         Dim inSection As Boolean = False
         Dim line As String
@@ -68,6 +64,7 @@ Public Class clsInifile
                 If inSection Then intRet = -(i + 1) - 2
             ElseIf inSection And InStr(line, "=") > 0 Then
                 If String.Compare(Trim(Left(line, InStr(line, "=") - 1)), key, True) = 0 Then Return i
+                If Not keys Is Nothing Then keys.Add(Trim(Left(line, InStr(line, "=") - 1)))
                 intRet = -(i + 1) - 2
             End If
         Next
