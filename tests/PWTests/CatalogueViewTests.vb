@@ -1,5 +1,5 @@
 ''' <summary>
-''' The device catalogue (007) opened from the View menu, over the stand-in drivers: its four trees,
+''' The device catalogue (PWCATALOGUE) opened from the View menu, over the stand-in drivers: its four trees,
 ''' the list they filter, the selection shared with the kernel, and the locked devices.
 ''' </summary>
 Public Class CatalogueViewTests

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' The device jobs, started from the program: the catalogue scan, adding a device from the
 ''' catalogue, deleting it with its children, copy and paste through the clipboard, and the project
-''' saved and opened again; through the kernel, the device object 013 with its project nodes and
+''' saved and opened again; through the kernel, the device object PWDO_PWIDL with its project nodes and
 ''' the stand-in drivers.
 ''' </summary>
 Public Class DeviceTests

@@ -1,5 +1,5 @@
 ''' <summary>
-''' The error list (004) opened from the View menu, and the error message window (010) that a new
+''' The error list (PWErrorMonitor) opened from the View menu, and the error message window (PWErrorMsg) that a new
 ''' error opens. Errors are raised as the parts raise theirs: an exception reported through
 ''' ShowExeption (source: the reporting part), or the kernel's error handler Add.
 ''' </summary>

@@ -1,5 +1,5 @@
 ''' <summary>
-''' The HART scan (008) opened from the View menu over a project with the stand-in communication
+''' The HART scan (PWHARTScan) opened from the View menu over a project with the stand-in communication
 ''' driver: its channels asked for the devices on their bus, the devices matched with the catalogue
 ''' and added under their channel.
 ''' </summary>

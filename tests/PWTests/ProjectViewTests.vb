@@ -1,5 +1,5 @@
 ''' <summary>
-''' The project tree (005) opened from the View menu: its marks on the nodes, the selection shared
+''' The project tree (PWPROJECT) opened from the View menu: its marks on the nodes, the selection shared
 ''' with the kernel, the Delete key's questions and the right-click device menu.
 ''' </summary>
 Public Class ProjectViewTests

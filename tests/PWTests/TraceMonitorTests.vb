@@ -1,5 +1,5 @@
 ''' <summary>
-''' The trace monitor (002), opened from the View menu: the kernel's log lines, the three filters of
+''' The trace monitor (PWMonitor), opened from the View menu: the kernel's log lines, the three filters of
 ''' its settings window, Clear, Save, and its open state across a restart. The monitor stores its
 ''' open state and filters in HKCU; each test puts them back.
 ''' </summary>
