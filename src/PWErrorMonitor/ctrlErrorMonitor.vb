@@ -21,11 +21,10 @@ Partial Public Class ctrlErrorMonitor
     Private m_Language As PWUtil.clsControlLanguageHelper
 
     Private Sub SetLanguage()
-        Dim InstanceName As String = TypeName(Me)
         m_Language.Update()
-        m_ErrorStr = m_Source.MainLanguage.GetString(CType(Me.Name, String), "Error", "Gerätefehler")
+        m_ErrorStr = m_Source.MainLanguage.GetString(Me.Name, "Error", "Gerätefehler")
 
-        Me.m_PWWindow.Caption = m_Source.MainLanguage.GetString(CType(Me.Name, String), Me.Name, "Fehler-Monitor")
+        Me.m_PWWindow.Caption = m_Source.MainLanguage.GetString(Me.Name, Me.Name, "Fehler-Monitor")
     End Sub
     
     Public Overrides ReadOnly Property IPACTwareDescriptor_id() As String
