@@ -154,25 +154,17 @@ Partial Public Class ctrlErrorMonitor
         ' Walks from ErrorCount down to 1, so the newest entry is listed first: with 3 errors the
         ' rows read "0003", "0002", "0001". With 0 errors the list just stays empty.
         While m_Counter > 0
-            Dim ed As PWID.IPACTwareErrorDescriptor
-
-            ed = PWBOError.ErrorItem(m_Counter)
-
-            FillListview(ed)
+            FillListview(PWBOError.ErrorItem(m_Counter))
             m_Counter = m_Counter - 1
         End While
     End Sub
 
     Private Sub FillListview(ByVal ErrDesc As PWID.IPACTwareErrorDescriptor)
         Dim name As String
-        Dim mon As PWID.IPACTwareInfomation
 
-        Dim s_Counter As String
         Dim a_item As System.Windows.forms.ListViewItem
 
-        s_Counter = Format(Me.m_Counter, "0000")
-
-        a_item = lsvData.Items.Add(s_Counter)
+        a_item = lsvData.Items.Add(Format(Me.m_Counter, "0000"))
 
         a_item.SubItems.Add(CStr(ErrDesc.TimeStamp))
 
@@ -181,8 +173,7 @@ Partial Public Class ctrlErrorMonitor
         Try
             ' Not every error source implements IPACTwareInfomation; a failed cast falls back to
             ' the source's type name.
-            mon = CType(ErrDesc.Source, PWID.IPACTwareInfomation)
-            name = mon.Name
+            name = CType(ErrDesc.Source, PWID.IPACTwareInfomation).Name
         Catch ex As Exception
             name = TypeName(ErrDesc.Source)
         End Try
