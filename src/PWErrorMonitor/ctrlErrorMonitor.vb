@@ -195,10 +195,10 @@ Partial Public Class ctrlErrorMonitor
     End Sub
 
     Private Sub lsvData_doubleclick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lsvData.doubleclick
-        Dim frmMonitor As New frmErrorProperties(Me.lsvData, m_Source.MainLanguage)
-        frmMonitor.ShowDialog()
-        frmMonitor.Dispose()
-        frmMonitor = Nothing
+        Dim frmProperties As New frmErrorProperties(Me.lsvData, m_Source.MainLanguage)
+        frmProperties.ShowDialog()
+        frmProperties.Dispose()
+        frmProperties = Nothing
 
     End Sub
 
