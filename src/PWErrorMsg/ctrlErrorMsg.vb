@@ -123,9 +123,8 @@ Public Class ctrlErrorMsg
     Private Sub btOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btOK.Click
         Try
             TraceIn()
-            Dim value As Boolean = CType(PWUtil.clsCheckbox.GetCheckbox(chkError, True, False), Boolean)
-            If value Then
-                Call m_Source.AddIgnoreSource(CType(m_ErrorSrcId, String))
+            If CType(PWUtil.clsCheckbox.GetCheckbox(chkError, True, False), Boolean) Then
+                Call m_Source.AddIgnoreSource(m_ErrorSrcId)
             End If
             m_PWWindow.Unload()
             TraceOut()
