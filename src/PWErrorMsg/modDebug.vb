@@ -18,12 +18,10 @@ Friend Module modDebug
     Private m_StackDepth As Integer = 0
 
     Private Sub Initialize()
-        Dim tmp As System.Reflection.Assembly
         Dim ret As Integer
 
         If m_Initialized Then Exit Sub
-        tmp = System.Reflection.Assembly.GetCallingAssembly
-        m_Name = tmp.FullName
+        m_Name = System.Reflection.Assembly.GetCallingAssembly.FullName
         ' Keeps the text before the first comma of the full name, i.e. the simple assembly name.
         m_Name = clsStringUtil.NextString(m_Name, ",")
 
