@@ -21,11 +21,10 @@ Partial Public Class ctrlErrorMonitor
     Private m_Language As PWUtil.clsControlLanguageHelper
 
     Private Sub SetLanguage()
-        Dim InstanceName As String = TypeName(Me)
         m_Language.Update()
-        m_ErrorStr = m_Source.MainLanguage.GetString(CType(Me.Name, String), "Error", "Gerätefehler")
+        m_ErrorStr = m_Source.MainLanguage.GetString(Me.Name, "Error", "Gerätefehler")
 
-        Me.m_PWWindow.Caption = m_Source.MainLanguage.GetString(CType(Me.Name, String), Me.Name, "Fehler-Monitor")
+        Me.m_PWWindow.Caption = m_Source.MainLanguage.GetString(Me.Name, Me.Name, "Fehler-Monitor")
     End Sub
     
     Public Overrides ReadOnly Property IPACTwareDescriptor_id() As String
@@ -155,25 +154,17 @@ Partial Public Class ctrlErrorMonitor
         ' Walks from ErrorCount down to 1, so the newest entry is listed first: with 3 errors the
         ' rows read "0003", "0002", "0001". With 0 errors the list just stays empty.
         While m_Counter > 0
-            Dim ed As PWID.IPACTwareErrorDescriptor
-
-            ed = PWBOError.ErrorItem(m_Counter)
-
-            FillListview(ed)
+            FillListview(PWBOError.ErrorItem(m_Counter))
             m_Counter = m_Counter - 1
         End While
     End Sub
 
     Private Sub FillListview(ByVal ErrDesc As PWID.IPACTwareErrorDescriptor)
         Dim name As String
-        Dim mon As PWID.IPACTwareInfomation
 
-        Dim s_Counter As String
         Dim a_item As System.Windows.forms.ListViewItem
 
-        s_Counter = Format(Me.m_Counter, "0000")
-
-        a_item = lsvData.Items.Add(s_Counter)
+        a_item = lsvData.Items.Add(Format(Me.m_Counter, "0000"))
 
         a_item.SubItems.Add(CStr(ErrDesc.TimeStamp))
 
@@ -182,8 +173,7 @@ Partial Public Class ctrlErrorMonitor
         Try
             ' Not every error source implements IPACTwareInfomation; a failed cast falls back to
             ' the source's type name.
-            mon = CType(ErrDesc.Source, PWID.IPACTwareInfomation)
-            name = mon.Name
+            name = CType(ErrDesc.Source, PWID.IPACTwareInfomation).Name
         Catch ex As Exception
             name = TypeName(ErrDesc.Source)
         End Try
@@ -205,10 +195,10 @@ Partial Public Class ctrlErrorMonitor
     End Sub
 
     Private Sub lsvData_doubleclick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lsvData.doubleclick
-        Dim frmMonitor As New frmErrorProperties(Me.lsvData, m_Source.MainLanguage)
-        frmMonitor.ShowDialog()
-        frmMonitor.Dispose()
-        frmMonitor = Nothing
+        Dim frmProperties As New frmErrorProperties(Me.lsvData, m_Source.MainLanguage)
+        frmProperties.ShowDialog()
+        frmProperties.Dispose()
+        frmProperties = Nothing
 
     End Sub
 
