@@ -34,10 +34,7 @@ Public Class clsRegistry
                                           ByRef Key As String, ByRef defval As String) _
                                           As String
         '   liest einen Eintrag
-        Dim str As String
-
-        str = GetRegValue(Registry.CurrentUser, regpath, Section, Key, defval)
-        GetSettingExt = CStr(str)
+        GetSettingExt = GetRegValue(Registry.CurrentUser, regpath, Section, Key, defval)
 
     End Function
     Public Shared Function SaveSettingExt(ByRef regpath As String, _
@@ -45,9 +42,7 @@ Public Class clsRegistry
                                           ByRef Key As String, ByRef setting As String) _
                                           As Boolean
         '   schreibt einen Eintrag
-        Dim ret As Boolean
-        ret = SetRegValue(Registry.CurrentUser, regpath, Section, Key, setting)
-        Return ret
+        Return SetRegValue(Registry.CurrentUser, regpath, Section, Key, setting)
     End Function
 
     ''' <summary>
