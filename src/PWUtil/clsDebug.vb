@@ -59,8 +59,7 @@ Public Class clsDebug
 	Public Sub New()
 		' GetCallingAssembly returns the assembly of the code that calls this constructor, so Name
 		' describes that caller, not this library, when constructed from elsewhere.
-		Dim assm As [Assembly] = [Assembly].GetCallingAssembly()
-		m_Name = assm.FullName
+		m_Name = [Assembly].GetCallingAssembly().FullName
 		' FullName begins with the simple name, followed by comma-separated version, culture and
 		' key.
 		m_Name = clsStringUtil.NextString(m_Name, ",", "")

@@ -52,9 +52,7 @@ Public Class clsPWBase
     ''' </summary>
     Public Overridable ReadOnly Property version() As String Implements IPACTwareInfomation.version
         Get
-            Dim asm As System.Reflection.Assembly
-            asm = System.Reflection.Assembly.GetCallingAssembly
-            Return asm.GetName.Version.ToString
+            Return System.Reflection.Assembly.GetCallingAssembly.GetName.Version.ToString
         End Get
     End Property
 
@@ -69,8 +67,7 @@ Public Class clsPWBase
     ''' </summary>
     Public Overridable ReadOnly Property CompanyIcon() As System.Drawing.Icon Implements IPACTwareInfomation.CompanyIcon
         Get
-            Dim ico As Icon = Nothing
-            Return ico
+            Return Nothing
         End Get
     End Property
 
@@ -88,8 +85,7 @@ Public Class clsPWBase
 
     Public Overridable ReadOnly Property IPACTwareInfomation_Icon() As System.Drawing.Icon
         Get
-            Dim ico As Icon = Nothing
-            Return ico
+            Return Nothing
         End Get
     End Property
 
