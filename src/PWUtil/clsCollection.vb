@@ -47,12 +47,12 @@ Public Class clsCollection
 	''' index may be a key string or a 1-based position. A missing entry returns defvalue.
 	''' </summary>
 	Public Function Item(ByVal index As Object, Optional ByVal defvalue As Object = Nothing) As Object
-		Dim Return_ As Object = defvalue
+		Dim RetVal As Object = defvalue
 		Try
-			Return_ = m_Col.Item(index)
+			RetVal = m_Col.Item(index)
 		Catch ex As Exception
 		End Try
-		Return Return_
+		Return RetVal
 	End Function
 
 	ReadOnly Property Count() As Long

@@ -42,11 +42,11 @@ Public Class clsListBox
     ''' Returns -1 when nothing is selected or the item is not a clsDataItem, and tag is then left
     ''' unchanged. An item whose Id is -1 therefore cannot be told apart from no selection.
     ''' </summary>
-    Public Shared Function GetListItemData(ByVal cmb As ListBox, Optional ByRef tag As Object = Nothing) As Long
+    Public Shared Function GetListItemData(ByVal lst As ListBox, Optional ByRef tag As Object = Nothing) As Long
         Dim sitem As clsDataItem
 
         Try
-            sitem = CType(cmb.SelectedItem, clsDataItem)
+            sitem = CType(lst.SelectedItem, clsDataItem)
             tag = sitem.Tag
             GetListItemData = sitem.Id
         Catch ex As Exception
