@@ -3,7 +3,7 @@ Option Explicit On
 
 Public Class clsInifile
     ''' <summary>
-    ''' Managed stand-ins for the INI functions of kernel32, which this platform lacks. Sections
+    ''' Managed counterparts of the INI functions of kernel32, which this platform lacks. Sections
     ''' and keys are matched without regard to case; lpReturnedString receives the value (or
     ''' lpDefault) cut to nSize - 1 characters and ended by a null.
     ''' </summary>
