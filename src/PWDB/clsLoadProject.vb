@@ -61,7 +61,7 @@ Friend Class clsLoadProject
             xml.Load(filename)
             ok = True
         Catch err
-            ShowMessage(702, PACTwareEnumMessageTypes.clsPACTwareErrors, 0, filename & "|" & err.Message)
+            ShowMessage(MSG_FILE_LOADERR, PACTwareEnumMessageTypes.clsPACTwareErrors, 0, filename & "|" & err.Message)
             ok = False
         End Try
 
@@ -87,7 +87,7 @@ Friend Class clsLoadProject
             ' Both header mismatches give message 700. A file that failed to load was already
             ' reported as 702.
             If Not ok Then
-                ShowMessage(700, PACTwareEnumMessageTypes.clsPACTwareErrors, 0, "")
+                ShowMessage(MSG_INV_FILE_VERSION, PACTwareEnumMessageTypes.clsPACTwareErrors, 0, "")
             End If
         End If
 
@@ -209,7 +209,7 @@ Friend Class clsLoadProject
                                     If dtname = "" Then
                                         dtname = "<UNKNOWN>"
                                     End If
-                                    ShowMessage(705, PACTwareEnumMessageTypes.clsPACTwareErrors, 0, dtname)
+                                    ShowMessage(ERR_FILE_LOAD_DTM, PACTwareEnumMessageTypes.clsPACTwareErrors, 0, dtname)
                                     ' Marked failed so that its children are skipped.
                                     failcol.Add(True, idpers)
                                 Else

@@ -178,7 +178,7 @@ Partial Friend Class clsLoadProjectPW2
                 Try
                     hDeviceCatalogID = hRow("DEVICENAME")
                 Catch
-                    ShowMessage(701, PWID.PACTwareEnumMessageTypes.Error, 0, "")
+                    ShowMessage(MSG_INV_PW24_FILE, PWID.PACTwareEnumMessageTypes.Error, 0, "")
                     Exit For
                 End Try
             End If
@@ -506,7 +506,7 @@ Partial Friend Class clsLoadProjectPW2
                 ' The message names the row's DEVICENAME when no catalogue entry matched on vendor
                 ' together with type id or name.
                 If Found = False Then
-                    ShowMessage(705, PWID.PACTwareEnumMessageTypes.Error, 0, deviceName)
+                    ShowMessage(ERR_FILE_LOAD_DTM, PWID.PACTwareEnumMessageTypes.Error, 0, deviceName)
                 End If
             End If
         Next

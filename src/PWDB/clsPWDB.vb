@@ -361,7 +361,7 @@ Public Class clsPWDB
                         ' the dialog. A name passed in directly skips this check.
                         If PWBO.UserRole <= 3 Then
                             If PWUtil.clsFile.FileExist(LoadFileName) Then
-                                ShowMessage(704)
+                                ShowMessage(MSG_OVERWRITE_EXISTING_NOT_ALLOWED)
                                 result = False
                             End If
                         End If
@@ -423,12 +423,12 @@ Public Class clsPWDB
                 End If
 
                 If Not result Then
-                    ShowMessage(703)
+                    ShowMessage(MSG_PROJECT_NOT_SAVED)
                 Else
                     Try
                         Doc.Load(ProjectName)
                     Catch expt As Exception
-                        ShowMessage(702, , 0, ProjectName & "|" & expt.Message)
+                        ShowMessage(MSG_FILE_LOADERR, , 0, ProjectName & "|" & expt.Message)
                         result = False
                     End Try
                 End If
@@ -443,7 +443,7 @@ Public Class clsPWDB
                     End If
 
                     If Not result Then
-                        ShowMessage(700)
+                        ShowMessage(MSG_INV_FILE_VERSION)
                     End If
                 End If
 
@@ -491,7 +491,7 @@ Public Class clsPWDB
                             End If
                         End If
                     Catch expt As Exception
-                        ShowMessage(706, , 0, expt.Message)
+                        ShowMessage(MSG_FILESAVE_ERR, , 0, expt.Message)
                         result = False
                         Try
                             x.Close()
@@ -555,7 +555,7 @@ Public Class clsPWDB
                         ' the file handle is released.
                         x.Close()
                     Catch expt As Exception
-                        ShowMessage(706, , 0, expt.Message)
+                        ShowMessage(MSG_FILESAVE_ERR, , 0, expt.Message)
                         result = False
                         Try
                             x.Close()
