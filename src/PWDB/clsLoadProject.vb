@@ -82,7 +82,7 @@ Friend Class clsLoadProject
                 'version
                 info = xml.GetInformation(CPROJ_HEAD & "/" & CPROJ_MAIN & "/" & CPROJ_VERSION)
                 ' Only format version "2" is accepted, and the comparison is on the text.
-                ok = (info = "2")
+                ok = (info = CPROJECTVERSION)
             End If
             ' Both header mismatches give message 700. A file that failed to load was already
             ' reported as 702.
@@ -181,7 +181,7 @@ Friend Class clsLoadProject
                     ' Type 7 nodes are created through the object named by BaseNodeTypeId. All
                     ' other types restore data into an existing persistent item with the same
                     ' NodeId.
-                    If [type] = 7 Then
+                    If [type] = PACTwareEnumObjectTyp.OBJT_DEVICE_TOPOLOGY Then
                         Dim dtname As String
                         dtname = xml.GetInformation(CPROJ_NODEBASETYPE, element)
                         Try

@@ -217,7 +217,7 @@ Partial Friend Class clsLoadProjectPW2
                             ' below build their keys with Str in the same way, so the keys match.
                             hColl.Add(tempID, Str(hRow("ID")), Nothing, Nothing)
 
-                            rw.AddResource("Version", "1")
+                            rw.AddResource(CNODE_VERSION, "1")
                             rw.AddResource(CNODE_VENDOR, hCatNode.Vendor)
                             rw.AddResource(CNODE_ID, tempID)
                             rw.AddResource(CNODE_NICNAME, hRow("NAME"))
@@ -459,7 +459,7 @@ Partial Friend Class clsLoadProjectPW2
                                 tempID = PWUtil.clsGuid.GetGuid
                                 hColl.Add(tempID, Str(hRow("ID")), Nothing, Nothing)
 
-                                rw.AddResource("Version", "1")
+                                rw.AddResource(CNODE_VERSION, "1")
                                 rw.AddResource(CNODE_VENDOR, hCatNode.Vendor)
                                 rw.AddResource(CNODE_ID, tempID)
                                 rw.AddResource(CNODE_NICNAME, hRow("NAME"))

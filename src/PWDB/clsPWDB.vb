@@ -359,7 +359,7 @@ Public Class clsPWDB
                         End If
                         ' Users with role 3 or lower may not overwrite an existing file through
                         ' the dialog. A name passed in directly skips this check.
-                        If PWBO.UserRole <= 3 Then
+                        If PWBO.UserRole <= PWID.PACTwareEnumUserRole.pcrMaintenance Then
                             If PWUtil.clsFile.FileExist(LoadFileName) Then
                                 ShowMessage(MSG_OVERWRITE_EXISTING_NOT_ALLOWED)
                                 result = False
@@ -439,7 +439,7 @@ Public Class clsPWDB
                         ActVersion = Doc.GetInformation(CPROJ_HEAD & "/" & CPROJ_MAIN & "/" & CPROJ_VERSION)
                         ' Nodes are written only into files whose PACTwareProject/PACTware/Version
                         ' is exactly "2". Any other value, or no value, ends with message 700.
-                        result = ActVersion = "2"
+                        result = ActVersion = CPROJECTVERSION
                     End If
 
                     If Not result Then
