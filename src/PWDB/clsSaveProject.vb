@@ -46,15 +46,15 @@ Friend Class clsSaveProject
         Dim xmltx As PWUtil.clsXml = New PWUtil.clsXml
         Dim xwrite As System.Xml.XmlTextWriter
         Dim ex As Exception
-        Dim max As Single
-        Dim [cstr] As String
+        Dim dif As Single
+        Dim status As String
         Dim minc As Long
-        Dim cmax As Single
+        Dim progress As Single
         Dim bret As Boolean
 
         ' Only the first 12 path characters are shown, so "C:\Projects\Plant\" appears as
         ' "C:\Projects\ ... \name".
-        [cstr] = "" & MainLanguage.GetString(TypeName(Me), "SaveDatafile", "Speichere Projektdatei") & " <" & _
+        status = "" & MainLanguage.GetString(TypeName(Me), "SaveDatafile", "Speichere Projektdatei") & " <" & _
                 Mid(PWUtil.clsFile.GetPath(m_FileName), 1, 12) & " ... \" & _
                 PWUtil.clsFile.StripPath(m_FileName) & ">"
 
@@ -66,10 +66,10 @@ Friend Class clsSaveProject
                m_PWDB.CallbackCol.Count + 3)
 
         ' minc is at least 3, so there is no division by zero.
-        max = CSng(100.0# / minc)
+        dif = CSng(100.0# / minc)
 
-        cmax = max
-        m_PWWindow.OnProgress(cmax, [cstr])
+        progress = dif
+        m_PWWindow.OnProgress(progress, status)
 
         If bret Then
 
@@ -86,8 +86,8 @@ Friend Class clsSaveProject
 
                 For i = 1 To m_PWDB.PersistentCol.Count
 
-                    cmax = cmax + max
-                    m_PWWindow.OnProgress(cmax, [cstr])
+                    progress = progress + dif
+                    m_PWWindow.OnProgress(progress, status)
 
                     IPer = m_PWDB.PersistentCol.Item(i)
 
@@ -125,8 +125,8 @@ Friend Class clsSaveProject
 SaveProjectNextNode:
                 Next
 
-                cmax += max
-                m_PWWindow.OnProgress(cmax, [cstr])
+                progress += dif
+                m_PWWindow.OnProgress(progress, status)
 
                 ' The document is built in memory and written to the file only here. A Nothing
                 ' encoding writes UTF-8, and creating the writer replaces an existing file, so it
@@ -153,8 +153,8 @@ SaveProjectNextNode:
 
         If bret Then
             ' Nun wird die Event Möglichkeit an die TCs weitergegeben
-            cmax += max
-            m_PWWindow.OnProgress(cmax, [cstr])
+            progress += dif
+            m_PWWindow.OnProgress(progress, status)
 
             ' Callbacks receive OnSaveData in collection order, and only after a successful write.
             For i = 1 To m_PWDB.CallbackCol.Count
@@ -173,15 +173,15 @@ SaveProjectNextNode:
     ''' otherwise the m_Success set by OnLoad.
     ''' </summary>
     Friend Function SaveProject(ByVal name As String) As Boolean
-        Dim [cstr] As String
+        Dim pg As String
 
         m_ActionStarted = True
         m_FileName = name
 
 
-        [cstr] = PWPOUiKernel.ShowProgressWindow(Me, MainLanguage.GetString(TypeName(Me), "SaveDatafile", "Speichere Projektdatei"))
+        pg = PWPOUiKernel.ShowProgressWindow(Me, MainLanguage.GetString(TypeName(Me), "SaveDatafile", "Speichere Projektdatei"))
 
-        SaveProject = [cstr] <> ""
+        SaveProject = pg <> ""
 
         If SaveProject Then
 
