@@ -326,7 +326,7 @@ Public Class clsPWDB
 
     Public Function SaveData(ByVal name As String) As Boolean Implements PWID.IPACTwareDatabase.SaveData
         Dim sfd As SaveFileDialog
-        Dim LoadFileName As String
+        Dim SaveFileName As String
 
         Dim result As Boolean = False
 
@@ -351,16 +351,16 @@ Public Class clsPWDB
                     If result Then
                         ' test ob wirklich speichern
 
-                        LoadFileName = .FileName
-                        If String.Compare(PWUtil.clsFile.GetExtension(LoadFileName), "PW3", True) <> 0 Then
+                        SaveFileName = .FileName
+                        If String.Compare(PWUtil.clsFile.GetExtension(SaveFileName), "PW3", True) <> 0 Then
                             ' The chosen name always ends up with the PW3 extension, e.g. "plant"
                             ' becomes "plant.PW3".
-                            LoadFileName &= ".PW3"
+                            SaveFileName &= ".PW3"
                         End If
                         ' Users with role 3 or lower may not overwrite an existing file through
                         ' the dialog. A name passed in directly skips this check.
                         If PWBO.UserRole <= PWID.PACTwareEnumUserRole.pcrMaintenance Then
-                            If PWUtil.clsFile.FileExist(LoadFileName) Then
+                            If PWUtil.clsFile.FileExist(SaveFileName) Then
                                 ShowMessage(MSG_OVERWRITE_EXISTING_NOT_ALLOWED)
                                 result = False
                             End If
@@ -369,7 +369,7 @@ Public Class clsPWDB
 
                 End With
             Else
-                LoadFileName = name
+                SaveFileName = name
                 result = True
             End If
 
@@ -377,7 +377,7 @@ Public Class clsPWDB
                 If m_SaveProject Is Nothing Then
                     m_SaveProject = New clsSaveProject(Me)
                 End If
-                result = m_SaveProject.SaveProject(LoadFileName)
+                result = m_SaveProject.SaveProject(SaveFileName)
             End If
 
             TraceOut()
@@ -402,7 +402,7 @@ Public Class clsPWDB
         Dim nodeId As String
         Dim ActVersion As String
 
-        Dim x As XmlTextWriter
+        Dim xwrite As XmlTextWriter
 
         Try
             TraceIn()
@@ -494,7 +494,7 @@ Public Class clsPWDB
                         ShowMessage(MSG_FILESAVE_ERR, , 0, expt.Message)
                         result = False
                         Try
-                            x.Close()
+                            xwrite.Close()
                         Catch
 
                         End Try
@@ -547,18 +547,18 @@ Public Class clsPWDB
                         Doc.AddAttribute(ActChild_1, CPROJ_DATAATTRIBUTE, CType(node, PWID.IPACTwarePersistentData).GetData)
 
                         ' und das Ganze dann speichern
-                        x = New XmlTextWriter(ProjectName, Nothing)
-                        x.Formatting = Formatting.Indented
-                        x.Indentation = 2
-                        Doc.Save(x)
+                        xwrite = New XmlTextWriter(ProjectName, Nothing)
+                        xwrite.Formatting = Formatting.Indented
+                        xwrite.Indentation = 2
+                        Doc.Save(xwrite)
                         ' Close flushes the writer. If Save throws, the catch below closes it so
                         ' the file handle is released.
-                        x.Close()
+                        xwrite.Close()
                     Catch expt As Exception
                         ShowMessage(MSG_FILESAVE_ERR, , 0, expt.Message)
                         result = False
                         Try
-                            x.Close()
+                            xwrite.Close()
                         Catch
 
                         End Try
