@@ -83,7 +83,7 @@ Partial Friend Class clsLoadProjectPW2
         Dim hCatNodeCol As PWID.IPACTwareCatalogueNodeCollection
         Dim hCatNode As PWID.IPACTwareCatalogueNode
         Dim cbEvent As PWID.IPACTwareDatabaseEvents
-        Dim sCurrentObject, text, DeviceID As String
+        Dim sCurrentObject, text, channelCaption As String
         Dim hDeviceCatalogID As String
         Dim deviceName, vendor As String
         Dim devTypeName As String
@@ -102,7 +102,7 @@ Partial Friend Class clsLoadProjectPW2
         Dim ParentID As String
         Dim parObjId As String
         Dim NodeCode As Boolean = False
-        Dim channelNumber2 As Integer
+        Dim channelNumber As Integer
         Dim bReader As System.IO.BinaryReader
 
         Dim xml As New PWUtil.clsXml
@@ -111,12 +111,11 @@ Partial Friend Class clsLoadProjectPW2
         Dim hParamDataTable, hDataTable As DataTable
         Dim hParameterAdapter, hDataAdapter As OleDb.OleDbDataAdapter
 
-        Dim MainLocalizationString As PWUtil.clsLanguage = MainLanguage
         Dim aliasName As String = TypeName(Me)
         Dim lokStringDefault As String
         sCurrentObject = "LoadDatafile"
         lokStringDefault = "Lade Projektdatei"
-        text = MainLocalizationString.GetString(aliasName, sCurrentObject, lokStringDefault) & " <" & m_FileName & ">"
+        text = MainLanguage.GetString(aliasName, sCurrentObject, lokStringDefault) & " <" & m_FileName & ">"
         hCol = New Collection
         dsMemStream = New MemoryStream
 
@@ -412,8 +411,8 @@ Partial Friend Class clsLoadProjectPW2
 
                             If searchBreak Then
                                 'ChennelNode herausfinden
-                                channelNumber2 = 0
-                                DeviceID = ""
+                                channelNumber = 0
+                                channelCaption = ""
                                 If Not Parent Is Nothing Then
                                     For Each hParameterRow In hData
                                         ' ChannelNumber is decoded like data type 3 and used as a
@@ -436,16 +435,16 @@ Partial Friend Class clsLoadProjectPW2
 
                                             bReader = New BinaryReader(dsMemStream)
 
-                                            channelNumber2 = bReader.ReadInt32()
+                                            channelNumber = bReader.ReadInt32()
                                             Exit For
                                         End If
                                     Next
 
-                                    If (channelNumber2 > 0) Then
+                                    If (channelNumber > 0) Then
                                         hParent = Parent
-                                        If (hParent.Childs.Count >= channelNumber2) Then
-                                            Parent = hParent.Childs.Item(channelNumber2)
-                                            DeviceID = CType(Parent, PWID.IPACTwareProjectNode).Caption
+                                        If (hParent.Childs.Count >= channelNumber) Then
+                                            Parent = hParent.Childs.Item(channelNumber)
+                                            channelCaption = CType(Parent, PWID.IPACTwareProjectNode).Caption
                                         End If
                                     End If
                                 End If
@@ -466,8 +465,8 @@ Partial Friend Class clsLoadProjectPW2
                                 rw.AddResource(CNODE_CLASSNAME, hRow("CLASSNAME"))
                                 rw.AddResource(CNODE_TYPE, CNODETYPE_NODE)
                                 rw.AddResource(CNODE_NAME, hRow("DEVICENAME"))
-                                If DeviceID <> "" Then
-                                    rw.AddResource(CNODE_CHANNEL, DeviceID)
+                                If channelCaption <> "" Then
+                                    rw.AddResource(CNODE_CHANNEL, channelCaption)
                                 End If
 
                                 For Each hParameterRow In hData
@@ -530,12 +529,11 @@ Partial Friend Class clsLoadProjectPW2
 
         'Merke Projektnamen
         m_FileName = name
-        Dim MainLocalizationString As PWUtil.clsLanguage = MainLanguage
         Dim aliasName As String = TypeName(Me)
         Dim lokString, lokStringFrom, lokStringDefault As String
         lokStringFrom = "LoadDatafile"
         lokStringDefault = "Lade Projektdatei"
-        lokString = MainLocalizationString.GetString(aliasName, lokStringFrom, lokStringDefault)
+        lokString = MainLanguage.GetString(aliasName, lokStringFrom, lokStringDefault)
 
         ' Fenster aufbauen
         Dim hfWindow As String = PWPOUiKernel.ShowProgressWindow(Me, lokString)
