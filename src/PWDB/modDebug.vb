@@ -26,8 +26,7 @@ Module modDebug
 
         ' The full name begins with the simple assembly name before the first comma, and m_Name is
         ' cut at that comma.
-        Dim asm As System.Reflection.Assembly = System.Reflection.Assembly.GetCallingAssembly
-        m_Name = asm.FullName
+        m_Name = System.Reflection.Assembly.GetCallingAssembly.FullName
         m_Name = PWUtil.clsStringUtil.NextString(m_Name, ",")
 
         ' Instantioiern der Debug Klasse 
