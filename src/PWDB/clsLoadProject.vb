@@ -61,7 +61,7 @@ Friend Class clsLoadProject
             xml.Load(filename)
             ok = True
         Catch err
-            ShowMessage(702, PACTwareEnumMessageTypes.clsPACTwareErrors, 0, filename & "|" & err.Message)
+            ShowMessage(MSG_FILE_LOADERR, PACTwareEnumMessageTypes.clsPACTwareErrors, 0, filename & "|" & err.Message)
             ok = False
         End Try
 
@@ -82,12 +82,12 @@ Friend Class clsLoadProject
                 'version
                 info = xml.GetInformation(CPROJ_HEAD & "/" & CPROJ_MAIN & "/" & CPROJ_VERSION)
                 ' Only format version "2" is accepted, and the comparison is on the text.
-                ok = (info = "2")
+                ok = (info = CPROJECTVERSION)
             End If
             ' Both header mismatches give message 700. A file that failed to load was already
             ' reported as 702.
             If Not ok Then
-                ShowMessage(700, PACTwareEnumMessageTypes.clsPACTwareErrors, 0, "")
+                ShowMessage(MSG_INV_FILE_VERSION, PACTwareEnumMessageTypes.clsPACTwareErrors, 0, "")
             End If
         End If
 
@@ -181,7 +181,7 @@ Friend Class clsLoadProject
                     ' Type 7 nodes are created through the object named by BaseNodeTypeId. All
                     ' other types restore data into an existing persistent item with the same
                     ' NodeId.
-                    If [type] = 7 Then
+                    If [type] = PACTwareEnumObjectTyp.OBJT_DEVICE_TOPOLOGY Then
                         Dim dtname As String
                         dtname = xml.GetInformation(CPROJ_NODEBASETYPE, element)
                         Try
@@ -209,7 +209,7 @@ Friend Class clsLoadProject
                                     If dtname = "" Then
                                         dtname = "<UNKNOWN>"
                                     End If
-                                    ShowMessage(705, PACTwareEnumMessageTypes.clsPACTwareErrors, 0, dtname)
+                                    ShowMessage(ERR_FILE_LOAD_DTM, PACTwareEnumMessageTypes.clsPACTwareErrors, 0, dtname)
                                     ' Marked failed so that its children are skipped.
                                     failcol.Add(True, idpers)
                                 Else
