@@ -47,12 +47,12 @@ Public Class clsPWDO
                 Dim NICFile As String
                 Dim axSalve As WelraTo.PACTwareConfigDTM
                 Dim cass As String
+                Dim NameField As String
                 Dim DescriptionField As String
-                Dim LangCode As String
                 Dim strErr As String
                 Dim p As PACTwareHelper.clsPicture
                 Dim mainNodeImage As System.Drawing.Icon = Nothing
-                Dim VorKey As Long
+                Dim DtmTypeMask As Long
                 Dim strID As String
                 Dim cassname As String
                 Dim dtmtype As Integer
@@ -86,10 +86,10 @@ Public Class clsPWDO
                     , "Software\PACTware Edition 2\Components", cassname, "", ""))
                     modGlobalVariables.PWBOLog.Add(modGlobalVariables.PWDO, PACTwareEnumLogTyp.LOG_INFO, " CASS: " & cass)
                     ' An entry without a class name keeps no values of the previous driver
-                    DescriptionField = "000" & cassname & "|"
-                    LangCode = "000|"
+                    NameField = "000" & cassname & "|"
+                    DescriptionField = "000|"
                     NICFile = cassname
-                    VorKey = 0
+                    DtmTypeMask = 0
                     mainNodeImage = Nothing
                     If cass <> "" Then
                         Try
@@ -108,8 +108,8 @@ Public Class clsPWDO
                                 Catch
                                 End Try
                                 NICFile = cassname
+                                NameField = ""
                                 DescriptionField = ""
-                                LangCode = ""
                                 If modGlobalVariables.MainLanguage.LanguageCount > 0 Then
                                     Dim j As Integer
                                     For j = 1 To modGlobalVariables.MainLanguage.LanguageCount
@@ -123,10 +123,10 @@ Public Class clsPWDO
                                         Catch Exeption As System.Exception
                                             strID = cassname
                                         End Try
-                                        DescriptionField = DescriptionField & Format(lcid, "000") & strID & "|"
+                                        NameField = NameField & Format(lcid, "000") & strID & "|"
                                         Try
                                             strID = .LoadResString(202)
-                                            LangCode = LangCode & Format(lcid, "000") & strID & "|"
+                                            DescriptionField = DescriptionField & Format(lcid, "000") & strID & "|"
                                         Catch Exeption As System.Exception
                                         End Try
                                     Next j
@@ -136,19 +136,19 @@ Public Class clsPWDO
                                     Catch Exeption As System.Exception
                                         strID = cassname
                                     End Try
-                                    DescriptionField = "000" & strID & "|"
+                                    NameField = "000" & strID & "|"
                                     Try
                                         strID = .LoadResString(202)
                                     Catch Exeption As System.Exception
                                         strID = ""
                                     End Try
-                                    LangCode = "000" & strID & "|"
+                                    DescriptionField = "000" & strID & "|"
                                 End If
-                                VorKey = CLng(clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine _
+                                DtmTypeMask = CLng(clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine _
                                         , "Software\PACTware Edition 2\Components", cassname, "DTMType", _
                                          0))
 
-                                If VorKey = 0 Then
+                                If DtmTypeMask = 0 Then
                                     Try
                                         dtmtype = .dtmtype
                                     Catch ex As Exception
@@ -179,7 +179,7 @@ Public Class clsPWDO
                                         Try
                                             .dtmtype = mask
                                             If .dtmtype = mask Then
-                                                VorKey = VorKey Or mask
+                                                DtmTypeMask = DtmTypeMask Or mask
                                             End If
                                         Catch ex As Exception
                                         End Try
@@ -210,8 +210,8 @@ Public Class clsPWDO
 
                             End With
                         Else
-                            DescriptionField = "000" & cassname & "|"
-                            LangCode = "000" & strErr & "|"
+                            NameField = "000" & cassname & "|"
+                            DescriptionField = "000" & strErr & "|"
                             mainNodeImage = New System.Drawing.Icon(dataobject.GetType(), "LOADERROR.ico")
                         End If
                     End If
@@ -222,11 +222,11 @@ Public Class clsPWDO
                     , "Software\PACTware Edition 2\Components", cassname, "DTMFeature", -1))
 
                     Dim pwcpro As PWUtil.clsProtocol
-                    Dim col As clsProtocolCollection = New clsProtocolCollection
                     Dim colParentInterface As clsProtocolCollection = New clsProtocolCollection
-                    Dim p1 As Short
-                    Dim p2 As Integer
-                    Dim p3 As Integer
+                    Dim colChildInterface As clsProtocolCollection = New clsProtocolCollection
+                    Dim ifacenr As Short
+                    Dim parentprotid As Integer
+                    Dim childprotid As Integer
                     Dim iniFile As String
                     Dim iniSection As String
                     Dim iniKey As String
@@ -235,36 +235,15 @@ Public Class clsPWDO
                     Dim strSep As String
                     Dim strRest As String
                     Dim protName As String
-                    p1 = 0
+                    ifacenr = 0
                     Do
-                        p2 = CInt(clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine, "Software\PACTware Edition 2\Components", cassname, "ParentInterface" & IIf(p1 = 0, "", Trim(Str(p1))), CShort(-1)))
-                        If p2 = -1 Then
+                        parentprotid = CInt(clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine, "Software\PACTware Edition 2\Components", cassname, "ParentInterface" & IIf(ifacenr = 0, "", Trim(Str(ifacenr))), CShort(-1)))
+                        If parentprotid = -1 Then
                             Exit Do
                         End If
                         iniFile = PACTware.Path & "PWIDL.INI"
                         iniSection = "Protocols"
-                        iniKey = PWUtil.clsStringUtil.FormatHexString(p2, "00000000")
-                        iniDefault = ""
-                        iniValue = PWUtil.clsInifile.GetSettingIni(iniFile, iniSection, iniKey, iniDefault)
-                        If iniValue <> "" Then
-                            strSep = ";"
-                            strRest = ""
-                            ask = False
-                            protName = UCase(PWUtil.clsStringUtil.NextString(iniValue, strSep, strRest, ask))
-                            pwcpro = New clsProtocol(protName, iniValue)
-                            Try
-                                col.Add(pwcpro)
-                            Catch Exeption As System.Exception
-                            End Try
-                        Else
-                            modGlobalVariables.PWBOLog.Add(modGlobalVariables.PWDO, PACTwareEnumLogTyp.LOG_INFO, " PARENTINTERFACE <" & PWUtil.clsStringUtil.FormatHexString(p2, "00000000") & "> not found!")
-                        End If
-
-                        p3 = CInt(clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine, "Software\PACTware Edition 2\Components", cassname, "ChildInterface" & IIf(p1 = 0, "", Trim(Str(p1))), CShort(-1)))
-
-                        iniFile = PACTware.Path & "PWIDL.INI"
-                        iniSection = "Protocols"
-                        iniKey = PWUtil.clsStringUtil.FormatHexString(p3, "00000000")
+                        iniKey = PWUtil.clsStringUtil.FormatHexString(parentprotid, "00000000")
                         iniDefault = ""
                         iniValue = PWUtil.clsInifile.GetSettingIni(iniFile, iniSection, iniKey, iniDefault)
                         If iniValue <> "" Then
@@ -278,35 +257,56 @@ Public Class clsPWDO
                             Catch Exeption As System.Exception
                             End Try
                         Else
-                            modGlobalVariables.PWBOLog.Add(modGlobalVariables.PWDO, PACTwareEnumLogTyp.LOG_INFO, " CHILDINTERFACE <" & PWUtil.clsStringUtil.FormatHexString(p3, "00000000") & "> not found!")
+                            modGlobalVariables.PWBOLog.Add(modGlobalVariables.PWDO, PACTwareEnumLogTyp.LOG_INFO, " PARENTINTERFACE <" & PWUtil.clsStringUtil.FormatHexString(parentprotid, "00000000") & "> not found!")
                         End If
-                        p1 = p1 + 1
+
+                        childprotid = CInt(clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine, "Software\PACTware Edition 2\Components", cassname, "ChildInterface" & IIf(ifacenr = 0, "", Trim(Str(ifacenr))), CShort(-1)))
+
+                        iniFile = PACTware.Path & "PWIDL.INI"
+                        iniSection = "Protocols"
+                        iniKey = PWUtil.clsStringUtil.FormatHexString(childprotid, "00000000")
+                        iniDefault = ""
+                        iniValue = PWUtil.clsInifile.GetSettingIni(iniFile, iniSection, iniKey, iniDefault)
+                        If iniValue <> "" Then
+                            strSep = ";"
+                            strRest = ""
+                            ask = False
+                            protName = UCase(PWUtil.clsStringUtil.NextString(iniValue, strSep, strRest, ask))
+                            pwcpro = New clsProtocol(protName, iniValue)
+                            Try
+                                colChildInterface.Add(pwcpro)
+                            Catch Exeption As System.Exception
+                            End Try
+                        Else
+                            modGlobalVariables.PWBOLog.Add(modGlobalVariables.PWDO, PACTwareEnumLogTyp.LOG_INFO, " CHILDINTERFACE <" & PWUtil.clsStringUtil.FormatHexString(childprotid, "00000000") & "> not found!")
+                        End If
+                        ifacenr = ifacenr + 1
                     Loop
                     If mainNodeImage Is Nothing = True Then
-                        If col.Count > 0 Then
-                            If colParentInterface.Count > 0 Then
+                        If colParentInterface.Count > 0 Then
+                            If colChildInterface.Count > 0 Then
                                 mainNodeImage = New System.Drawing.Icon(This.GetType(), "GATEWAY.ICO")
                             Else
                                 mainNodeImage = New System.Drawing.Icon(This.GetType(), "DEVICE.ICO")
                             End If
                         Else
-                            If colParentInterface.Count > 0 Then
+                            If colChildInterface.Count > 0 Then
                                 mainNodeImage = New System.Drawing.Icon(This.GetType(), "COMMUNICATION.ICO")
                             End If
                         End If
                     End If
                     pwctemp = New clsCatalogueNode(cassname _
                                         , cass _
+                                        , NameField _
                                         , DescriptionField _
-                                        , LangCode _
                                         , Vendor _
                                         , Group _
                                         , mainNodeImage _
+                                        , colChildInterface _
                                         , colParentInterface _
-                                        , col _
                                         , dtmfeature _
                                         , pwdtypenr _
-                                        , VorKey _
+                                        , DtmTypeMask _
                                         , NICFile)
                     pwcitemscolinside.Add(pwctemp)
                     Try
