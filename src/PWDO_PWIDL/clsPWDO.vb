@@ -158,23 +158,23 @@ Public Class clsPWDO
                                         Dim mask As Integer
                                         Select Case r
                                             Case 0
-                                                mask = 4
+                                                mask = WelraTo.DTM_TYPE.ID_TYPE_INFO
                                             Case 1
-                                                mask = 8
+                                                mask = WelraTo.DTM_TYPE.ID_TYPE_DESC
                                             Case 2
-                                                mask = 1
+                                                mask = WelraTo.DTM_TYPE.ID_TYPE_PARAMETER
                                             Case 3
-                                                mask = 2
+                                                mask = WelraTo.DTM_TYPE.ID_TYPE_DIAGNOSE
                                             Case 4
-                                                mask = 16
+                                                mask = WelraTo.DTM_TYPE.ID_TYPE_MEASURE
                                             Case 5
-                                                mask = 32
+                                                mask = WelraTo.DTM_TYPE.ID_TYPE_SIMULATE
                                             Case 6
-                                                mask = 64
+                                                mask = WelraTo.DTM_TYPE.ID_TYPE_ONLINE
                                             Case 7
-                                                mask = 128
+                                                mask = WelraTo.DTM_TYPE.ID_TYPE_SERVICE
                                             Case 8
-                                                mask = 256
+                                                mask = WelraTo.DTM_TYPE.ID_TYPE_TREND
                                         End Select
                                         Try
                                             .dtmtype = mask
@@ -707,7 +707,7 @@ Public Class clsPWDO
     ''' </summary>
     Public Function GetMenu(ByVal node As PWID.IPACTwareProjectNode) As PWID.IPACTwareMenu
         Dim mnuRet As New clsMenu
-        Dim arrMask() As Integer = {1, 64, 16, 2, 256, 32, 128}
+        Dim arrMask() As Integer = {WelraTo.DTM_TYPE.ID_TYPE_PARAMETER, WelraTo.DTM_TYPE.ID_TYPE_ONLINE, WelraTo.DTM_TYPE.ID_TYPE_MEASURE, WelraTo.DTM_TYPE.ID_TYPE_DIAGNOSE, WelraTo.DTM_TYPE.ID_TYPE_TREND, WelraTo.DTM_TYPE.ID_TYPE_SIMULATE, WelraTo.DTM_TYPE.ID_TYPE_SERVICE}
         Dim arrCaption() As String = {MenuParameterStr, MenuOnlineStr, MenuMeasurementStr, MenuDiagnosisStr, MenuTrendStr, MenuSimulateStr, MenuServiceStr}
         Dim lngType As Long
         Dim i As Integer
