@@ -355,7 +355,6 @@ Public Class clsPWDO
     End Sub
 #Region "Class Property Code"
     Friend Sub AddObjGarbagePtr(ByVal obj As Object)
-        Dim sec As IntPtr
         Try
             ' The garbage collector frees managed drivers; there is no pointer left to collect
         Catch
@@ -594,12 +593,11 @@ Public Class clsPWDO
             modGlobalVariables.PWIDLEvent = Nothing
             Dim i As Integer
             Dim p As IntPtr
-            Dim c As Integer
             For i = 1 To (m_ObjPtrCol.Count)
                 p = CType(m_ObjPtrCol.Item(i, Nothing), IntPtr)
                 ' Each stored pointer is released once; the other references belong to their holders
                 Try
-                    c = System.Runtime.InteropServices.Marshal.Release(p)
+                    System.Runtime.InteropServices.Marshal.Release(p)
                 Catch
                 End Try
 
