@@ -64,12 +64,12 @@ Public Class clsAction
         Dim changedate As DateTime
         Dim configdtm As PACTwareConfigDTM
         Dim retval As Integer
-        Dim dummychilddtm As Boolean
+        Dim found As Boolean
         Dim i As Integer
-        Dim cataloguepath As String
+        Dim idstr As String
         Dim cataloguenode As clsCatalogueNode
         Dim [object] As DictionaryEntry
-        Dim tmp3 As String
+        Dim parname As String
         Dim parameter As PACTwareParameter
         Dim parentdtm As PACTwareConfigDTM
         Dim parameters As PACTwareParameters
@@ -89,7 +89,7 @@ Public Class clsAction
         If Not actiondata.ParentNode Is Nothing Then
             parentdtm = actiondata.ParentNode.ObjectPointer
         End If
-        cataloguepath = actiondata.Id
+        idstr = actiondata.Id
         cataloguenode = actiondata.CatalogueNode
 
         changedate = CDate(PWUtil.modResXml.GetEntry(actiondata.ResXml, "ChangeDate", Now))
@@ -108,19 +108,19 @@ Public Class clsAction
             For Each [object] In actiondata.ResXml
                 ' Keys starting with "ParData" carry one parameter each, and the rest of the
                 ' key is its name. "ParDataRange" sets "Range". Known names are overwritten
-                ' and unknown names are appended. dummychilddtm is the found flag here.
+                ' and unknown names are appended.
                 If Left([object].Key, Len("ParData")) = "ParData" Then
-                    dummychilddtm = False
-                    tmp3 = Mid([object].Key, Len("ParData") + 1)
+                    found = False
+                    parname = Mid([object].Key, Len("ParData") + 1)
                     For Each parameter In parameters
-                        If tmp3 = parameter.name Then
+                        If parname = parameter.name Then
                             parameter.value = [object].Value
-                            dummychilddtm = True
+                            found = True
                             Exit For
                         End If
                     Next
-                    If Not dummychilddtm Then
-                        parameters.Add(tmp3, [object].Value)
+                    If Not found Then
+                        parameters.Add(parname, [object].Value)
                     End If
                 End If
             Next
@@ -131,7 +131,7 @@ Public Class clsAction
         ' Events are detached while the project node is built. Anything the DTM raises during
         ' construction does not reach PWIDLEvent before the node exists.
         configdtm.DTMEvent = Nothing
-        projectnode = New clsProjectNode(configdtm, actiondata.CatalogueNode, actiondata.ParentNode, cataloguepath, changedate, creationdate, dtmcomment)
+        projectnode = New clsProjectNode(configdtm, actiondata.CatalogueNode, actiondata.ParentNode, idstr, changedate, creationdate, dtmcomment)
         ' A single channel is hidden before anyone is told of it; its children show under its parent.
         projectnode.Visible = Not CBool(PWUtil.modResXml.GetEntry(actiondata.ResXml, "SingleChannel", False))
         configdtm.DTMEvent = PWIDLEvent
@@ -199,12 +199,12 @@ errh:
         Dim changedate As DateTime
         Dim configdtm As PACTwareConfigDTM
         Dim retval As Integer
-        Dim dummychilddtm As Boolean
+        Dim found As Boolean
         Dim i As Short
         Dim cataloguepath As String
         Dim cataloguenode As clsCatalogueNode
         Dim [object] As DictionaryEntry
-        Dim tmp2, tmp3 As String
+        Dim dtmname, parname As String
         Dim parameter As PACTwareParameter
         Dim parentdtm As PACTwareConfigDTM
         Dim parameters As PACTwareParameters
@@ -238,7 +238,7 @@ errh:
             parentdtm = actiondata.ParentNode.ObjectPointer
         End If
 
-        tmp2 = cataloguenode.Nicname
+        dtmname = cataloguenode.Nicname
         If cataloguenode.Classname <> "" Then
             configdtm = Nothing
             ' Parsed as (Not parentdtm Is Nothing) And (Not haschildDtm). Restored nodes
@@ -259,7 +259,7 @@ errh:
                     ' telling listeners.
                     If configdtm Is Nothing Then
                         If showMsg Then
-                            ShowMessage(1200, PWID.PACTwareEnumMessageTypes.MsgErrorOK, 0, tmp2)
+                            ShowMessage(1200, PWID.PACTwareEnumMessageTypes.MsgErrorOK, 0, dtmname)
                         End If
                         CreateNode = False
                         Exit Function
@@ -272,7 +272,7 @@ errh:
                         descriptionkey = ""
                         descriptionkey = .LoadResString(200)
                         If descriptionkey <> "" And descriptionkey <> cataloguenode.Classname Then
-                            tmp2 = .LoadResString(201)
+                            dtmname = .LoadResString(201)
                         End If
                     End With
                 End If
@@ -325,17 +325,17 @@ errh:
                     parameters = .Parameter
                     For Each [object] In actiondata.ResXml
                         If Left([object].Key, Len("ParData")) = "ParData" Then
-                            dummychilddtm = False
-                            tmp3 = Mid([object].Key, Len("ParData") + 1)
+                            found = False
+                            parname = Mid([object].Key, Len("ParData") + 1)
                             For Each parameter In parameters
-                                If tmp3 = parameter.name Then
+                                If parname = parameter.name Then
                                     parameter.value = [object].Value
-                                    dummychilddtm = True
+                                    found = True
                                     Exit For
                                 End If
                             Next
-                            If Not dummychilddtm Then
-                                parameters.Add(tmp3, [object].Value)
+                            If Not found Then
+                                parameters.Add(parname, [object].Value)
                             End If
                         End If
                     Next
