@@ -212,12 +212,12 @@ errh:
         Dim parenttopology As PWID.IPACTwareProjectNodeTopology
         Dim projectnode As clsProjectNode
         Dim descriptionkey As String
-        Dim haschildDtm As Boolean
+        Dim restore As Boolean
         Dim showMsg As Boolean = True
         CreateNode = False
         ' Saved settings mean a restore. The DTM is then built directly, and its dates,
         ' comment and parameters come from ResXml.
-        haschildDtm = Not actiondata.ResXml Is Nothing
+        restore = Not actiondata.ResXml Is Nothing
 
         cataloguenode = CType(actiondata.CatalogueNode, clsCatalogueNode)
         parenttopology = Nothing
@@ -241,9 +241,9 @@ errh:
         dtmname = cataloguenode.Nicname
         If cataloguenode.Classname <> "" Then
             configdtm = Nothing
-            ' Parsed as (Not parentdtm Is Nothing) And (Not haschildDtm). Restored nodes
+            ' Parsed as (Not parentdtm Is Nothing) And (Not restore). Restored nodes
             ' therefore never go through the parent's AddChild.
-            If Not parentdtm Is Nothing And Not haschildDtm Then
+            If Not parentdtm Is Nothing And Not restore Then
                 parameters = Nothing
                 ' Parameters of the clipboard node are handed to the new child, so a paste
                 ' copies its settings.
@@ -590,7 +590,7 @@ errh:
     ' same, but only adds
     Friend Shared Sub LoadNewChildDtms(ByVal projnode As clsProjectNode)
         Dim id As Long
-        Dim constructionpath As String
+        Dim nicname As String
         Dim callbackcol As PWUtil.clsCollection
         Dim cataloguenodeobject As PWID.IPACTwareCatalogueNode
         Dim cataloguenode As clsCatalogueNode
@@ -604,12 +604,12 @@ errh:
 
             ' Resource 201 of the child DTM is matched against catalogue nicknames. A DTM with
             ' no matching entry gets no node.
-            constructionpath = configdtm.LoadResString(201)
+            nicname = configdtm.LoadResString(201)
             For id = 1 To PWBO.Catalogue.Count()
                 cataloguenodeobject = PWBO.Catalogue.Item(id)
                 If TypeOf cataloguenodeobject Is clsCatalogueNode Then
                     cataloguenode = cataloguenodeobject
-                    If cataloguenode.Nicname = constructionpath Then
+                    If cataloguenode.Nicname = nicname Then
                         Exit For
                     End If
                     ' Reset so that a full pass without a match leaves Nothing.
@@ -652,7 +652,7 @@ errh:
     Friend Shared Sub UpdateChildDtms(ByVal projnode As clsProjectNode)
         Dim found As Boolean
         Dim id As Long
-        Dim constructionpath As String
+        Dim nicname As String
         Dim callbackcol As PWUtil.clsCollection
         Dim cataloguenodeobject As PWID.IPACTwareCatalogueNode
         Dim cataloguenode As clsCatalogueNode
@@ -678,16 +678,16 @@ errh:
 
             If Not found Then
                 Try
-                    constructionpath = configdtm.LoadResString(201)
+                    nicname = configdtm.LoadResString(201)
                 Catch
-                    constructionpath = ""
+                    nicname = ""
                 End Try
-                If constructionpath <> "" Then
+                If nicname <> "" Then
                     For id = 1 To PWBO.Catalogue.Count
                         cataloguenodeobject = PWBO.Catalogue.Item(id)
                         If TypeOf cataloguenodeobject Is clsCatalogueNode Then
                             cataloguenode = cataloguenodeobject
-                            If cataloguenode.Nicname = constructionpath Then
+                            If cataloguenode.Nicname = nicname Then
                                 Exit For
                             End If
                             cataloguenode = Nothing
