@@ -369,7 +369,7 @@ Public Class clsCatalogueNode
     End Function
 #End Region
 
-#Region " IPACTwareControlInformation "
+#Region " IPACTwarePersistentData "
     Public ReadOnly Property Changed() As Boolean _
         Implements IPACTwarePersistentData.Changed
         Get
