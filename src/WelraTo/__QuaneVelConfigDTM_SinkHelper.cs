@@ -21,25 +21,25 @@ namespace WelraTo
 
 
 		/// <summary>
-		/// The handler may change a through ref, and that value goes back to the source that raised
+		/// The handler may change flag through ref, and that value goes back to the source that raised
 		/// the event.
 		/// </summary>
-		public void ConnectRequest(ref Boolean a)
+		public void ConnectRequest(ref Boolean flag)
 		{
 			if (m_ConnectRequestDelegate != null)
 			{
-				m_ConnectRequestDelegate(ref a);
+				m_ConnectRequestDelegate(ref flag);
                 return;
 			}
             return;
             
 		}
 
-		public void Protocoll(int a,String b)
+		public void Protocoll(int typ,String data)
 		{
 			if (m_ProtocollDelegate != null)
 			{
-				m_ProtocollDelegate(a,b);
+				m_ProtocollDelegate(typ,data);
                 return;
 			}
             return;
