@@ -205,7 +205,7 @@ namespace WelraTo
 		/// DispId 0, not as an ordinary method.
 		/// </summary>
 		[DispId(0), SpecialName]
-		void let_value([MarshalAs(UnmanagedType.Struct), In] object p0);
+		void let_value([MarshalAs(UnmanagedType.Struct), In] object value);
 		[DispId(0x60030001)]
 		string name { [return: MarshalAs(UnmanagedType.BStr)] get; [param: MarshalAs(UnmanagedType.BStr), In] set; }
 		/// <summary>
@@ -249,7 +249,7 @@ namespace WelraTo
 	{
 		// Methoden
 		[MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime), DispId(0), SpecialName]
-		public virtual extern void let_value([MarshalAs(UnmanagedType.Struct), In] object p0);
+		public virtual extern void let_value([MarshalAs(UnmanagedType.Struct), In] object value);
 		[DispId(0x60030001)]
 		public virtual extern string name { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)][return: MarshalAs(UnmanagedType.BStr)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)][param: MarshalAs(UnmanagedType.BStr), In] set; }
 		[DispId(0)]

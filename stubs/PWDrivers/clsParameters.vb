@@ -7,8 +7,8 @@ Public Class clsParameter
     Private m_Name As String
     Private m_Value As Object
 
-    Public Sub let_value(ByVal p0 As Object) Implements _QuaneVelParameter.let_value
-        m_Value = p0
+    Public Sub let_value(ByVal value As Object) Implements _QuaneVelParameter.let_value
+        m_Value = value
     End Sub
 
     Public Property name() As String Implements _QuaneVelParameter.name
