@@ -64,12 +64,12 @@ Public Class clsAction
         Dim changedate As DateTime
         Dim configdtm As PACTwareConfigDTM
         Dim retval As Integer
-        Dim dummychilddtm As Boolean
+        Dim found As Boolean
         Dim i As Integer
-        Dim cataloguepath As String
+        Dim idstr As String
         Dim cataloguenode As clsCatalogueNode
         Dim [object] As DictionaryEntry
-        Dim tmp3 As String
+        Dim parname As String
         Dim parameter As PACTwareParameter
         Dim parentdtm As PACTwareConfigDTM
         Dim parameters As PACTwareParameters
@@ -89,7 +89,7 @@ Public Class clsAction
         If Not actiondata.ParentNode Is Nothing Then
             parentdtm = actiondata.ParentNode.ObjectPointer
         End If
-        cataloguepath = actiondata.Id
+        idstr = actiondata.Id
         cataloguenode = actiondata.CatalogueNode
 
         changedate = CDate(PWUtil.modResXml.GetEntry(actiondata.ResXml, "ChangeDate", Now))
@@ -108,19 +108,19 @@ Public Class clsAction
             For Each [object] In actiondata.ResXml
                 ' Keys starting with "ParData" carry one parameter each, and the rest of the
                 ' key is its name. "ParDataRange" sets "Range". Known names are overwritten
-                ' and unknown names are appended. dummychilddtm is the found flag here.
+                ' and unknown names are appended.
                 If Left([object].Key, Len("ParData")) = "ParData" Then
-                    dummychilddtm = False
-                    tmp3 = Mid([object].Key, Len("ParData") + 1)
+                    found = False
+                    parname = Mid([object].Key, Len("ParData") + 1)
                     For Each parameter In parameters
-                        If tmp3 = parameter.name Then
+                        If parname = parameter.name Then
                             parameter.value = [object].Value
-                            dummychilddtm = True
+                            found = True
                             Exit For
                         End If
                     Next
-                    If Not dummychilddtm Then
-                        parameters.Add(tmp3, [object].Value)
+                    If Not found Then
+                        parameters.Add(parname, [object].Value)
                     End If
                 End If
             Next
@@ -131,7 +131,7 @@ Public Class clsAction
         ' Events are detached while the project node is built. Anything the DTM raises during
         ' construction does not reach PWIDLEvent before the node exists.
         configdtm.DTMEvent = Nothing
-        projectnode = New clsProjectNode(configdtm, actiondata.CatalogueNode, actiondata.ParentNode, cataloguepath, changedate, creationdate, dtmcomment)
+        projectnode = New clsProjectNode(configdtm, actiondata.CatalogueNode, actiondata.ParentNode, idstr, changedate, creationdate, dtmcomment)
         ' A single channel is hidden before anyone is told of it; its children show under its parent.
         projectnode.Visible = Not CBool(PWUtil.modResXml.GetEntry(actiondata.ResXml, "SingleChannel", False))
         configdtm.DTMEvent = PWIDLEvent
@@ -199,12 +199,12 @@ errh:
         Dim changedate As DateTime
         Dim configdtm As PACTwareConfigDTM
         Dim retval As Integer
-        Dim dummychilddtm As Boolean
+        Dim found As Boolean
         Dim i As Short
         Dim cataloguepath As String
         Dim cataloguenode As clsCatalogueNode
         Dim [object] As DictionaryEntry
-        Dim tmp2, tmp3 As String
+        Dim dtmname, parname As String
         Dim parameter As PACTwareParameter
         Dim parentdtm As PACTwareConfigDTM
         Dim parameters As PACTwareParameters
@@ -212,12 +212,12 @@ errh:
         Dim parenttopology As PWID.IPACTwareProjectNodeTopology
         Dim projectnode As clsProjectNode
         Dim descriptionkey As String
-        Dim haschildDtm As Boolean
+        Dim restore As Boolean
         Dim showMsg As Boolean = True
         CreateNode = False
         ' Saved settings mean a restore. The DTM is then built directly, and its dates,
         ' comment and parameters come from ResXml.
-        haschildDtm = Not actiondata.ResXml Is Nothing
+        restore = Not actiondata.ResXml Is Nothing
 
         cataloguenode = CType(actiondata.CatalogueNode, clsCatalogueNode)
         parenttopology = Nothing
@@ -238,12 +238,12 @@ errh:
             parentdtm = actiondata.ParentNode.ObjectPointer
         End If
 
-        tmp2 = cataloguenode.Nicname
+        dtmname = cataloguenode.Nicname
         If cataloguenode.Classname <> "" Then
             configdtm = Nothing
-            ' Parsed as (Not parentdtm Is Nothing) And (Not haschildDtm). Restored nodes
+            ' Parsed as (Not parentdtm Is Nothing) And (Not restore). Restored nodes
             ' therefore never go through the parent's AddChild.
-            If Not parentdtm Is Nothing And Not haschildDtm Then
+            If Not parentdtm Is Nothing And Not restore Then
                 parameters = Nothing
                 ' Parameters of the clipboard node are handed to the new child, so a paste
                 ' copies its settings.
@@ -259,7 +259,7 @@ errh:
                     ' telling listeners.
                     If configdtm Is Nothing Then
                         If showMsg Then
-                            ShowMessage(1200, PWID.PACTwareEnumMessageTypes.MsgErrorOK, 0, tmp2)
+                            ShowMessage(1200, PWID.PACTwareEnumMessageTypes.MsgErrorOK, 0, dtmname)
                         End If
                         CreateNode = False
                         Exit Function
@@ -272,7 +272,7 @@ errh:
                         descriptionkey = ""
                         descriptionkey = .LoadResString(200)
                         If descriptionkey <> "" And descriptionkey <> cataloguenode.Classname Then
-                            tmp2 = .LoadResString(201)
+                            dtmname = .LoadResString(201)
                         End If
                     End With
                 End If
@@ -325,17 +325,17 @@ errh:
                     parameters = .Parameter
                     For Each [object] In actiondata.ResXml
                         If Left([object].Key, Len("ParData")) = "ParData" Then
-                            dummychilddtm = False
-                            tmp3 = Mid([object].Key, Len("ParData") + 1)
+                            found = False
+                            parname = Mid([object].Key, Len("ParData") + 1)
                             For Each parameter In parameters
-                                If tmp3 = parameter.name Then
+                                If parname = parameter.name Then
                                     parameter.value = [object].Value
-                                    dummychilddtm = True
+                                    found = True
                                     Exit For
                                 End If
                             Next
-                            If Not dummychilddtm Then
-                                parameters.Add(tmp3, [object].Value)
+                            If Not found Then
+                                parameters.Add(parname, [object].Value)
                             End If
                         End If
                     Next
@@ -590,7 +590,7 @@ errh:
     ' same, but only adds
     Friend Shared Sub LoadNewChildDtms(ByVal projnode As clsProjectNode)
         Dim id As Long
-        Dim constructionpath As String
+        Dim nicname As String
         Dim callbackcol As PWUtil.clsCollection
         Dim cataloguenodeobject As PWID.IPACTwareCatalogueNode
         Dim cataloguenode As clsCatalogueNode
@@ -604,12 +604,12 @@ errh:
 
             ' Resource 201 of the child DTM is matched against catalogue nicknames. A DTM with
             ' no matching entry gets no node.
-            constructionpath = configdtm.LoadResString(201)
+            nicname = configdtm.LoadResString(201)
             For id = 1 To PWBO.Catalogue.Count()
                 cataloguenodeobject = PWBO.Catalogue.Item(id)
                 If TypeOf cataloguenodeobject Is clsCatalogueNode Then
                     cataloguenode = cataloguenodeobject
-                    If cataloguenode.Nicname = constructionpath Then
+                    If cataloguenode.Nicname = nicname Then
                         Exit For
                     End If
                     ' Reset so that a full pass without a match leaves Nothing.
@@ -652,7 +652,7 @@ errh:
     Friend Shared Sub UpdateChildDtms(ByVal projnode As clsProjectNode)
         Dim found As Boolean
         Dim id As Long
-        Dim constructionpath As String
+        Dim nicname As String
         Dim callbackcol As PWUtil.clsCollection
         Dim cataloguenodeobject As PWID.IPACTwareCatalogueNode
         Dim cataloguenode As clsCatalogueNode
@@ -678,16 +678,16 @@ errh:
 
             If Not found Then
                 Try
-                    constructionpath = configdtm.LoadResString(201)
+                    nicname = configdtm.LoadResString(201)
                 Catch
-                    constructionpath = ""
+                    nicname = ""
                 End Try
-                If constructionpath <> "" Then
+                If nicname <> "" Then
                     For id = 1 To PWBO.Catalogue.Count
                         cataloguenodeobject = PWBO.Catalogue.Item(id)
                         If TypeOf cataloguenodeobject Is clsCatalogueNode Then
                             cataloguenode = cataloguenodeobject
-                            If cataloguenode.Nicname = constructionpath Then
+                            If cataloguenode.Nicname = nicname Then
                                 Exit For
                             End If
                             cataloguenode = Nothing
