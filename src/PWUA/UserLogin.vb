@@ -125,7 +125,7 @@ Public Class clsPWUA
             If nr <> 0 Then
                 RetVal = True
             Else
-                ShowMessage(1000, PWID.PACTwareEnumMessageTypes.mtLogError, 0, "")
+                ShowMessage(MSG_NO_USER, PWID.PACTwareEnumMessageTypes.mtLogError, 0, "")
             End If
 
             TraceOut()

@@ -114,7 +114,7 @@ Public Class ctrlOptions
         ' When changes are not allowed the panel still opens, but every checkbox, password button
         ' and OK stays disabled.
         If regActionAllowed(Registry.LocalMachine, "Software\PACTware\PACTware 3.0\\Users", 1) = False Then
-            Call ShowMessage(1003, PWID.PACTwareEnumMessageTypes.PWMB_AccessDenied, 0, "")
+            Call ShowMessage(MSG_NO_WRITE_ACCESS, PWID.PACTwareEnumMessageTypes.PWMB_AccessDenied, 0, "")
             nTry = False
         End If
 

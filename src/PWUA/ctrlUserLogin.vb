@@ -83,14 +83,14 @@ Public Class ctrlUserLogin
             Password = Trim(Decrypt(Password))
             If Password <> txtPassword.Text Then
                 message = PWID.PACTwareEnumMessageTypes.pwInformation
-                Call ShowMessage(1001, message, 0, "")
+                Call ShowMessage(MSG_WRONG_PASSWORD, message, 0, "")
                 Exit Sub
             End If
             m_Source.UserRole = CType(UserID + 1, PWID.PACTwareEnumUserRole)
         Else
             ' Passwort ist NULL-String --> es ist noch kein Password vergeben worden
             message = PWID.PACTwareEnumMessageTypes.pwInformation
-            Call ShowMessage(1001, message, 0, "")
+            Call ShowMessage(MSG_WRONG_PASSWORD, message, 0, "")
             Exit Sub
         End If
 
