@@ -98,7 +98,7 @@ Public Class clsPWUA
             PWBOLog = kernel
 
             ' PWBO must be assigned first, since the UI kernel is taken from it.
-            PWPOUiKernel = CType(PWBO.UserInterface, PWID.IPACTwareUIKernel)
+            PWPOUiKernel = PWBO.UserInterface
             PWPOWindowCol = CType(PWPOUiKernel, PWID.IPACTwareWindowCollection)
 
             ' The appended "0000" keeps Mid from running past the end when the registry value is
