@@ -106,7 +106,7 @@ Public Class ctrlOptions
         End Try
     End Sub
 
-    Private Sub ctrlUserLogin_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub ctrlOptions_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim cntUser As CheckBox
         Dim nTry As Boolean = True
         Dim U As Short
