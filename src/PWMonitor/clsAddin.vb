@@ -106,7 +106,6 @@ Public Class clsAddin
 
     Public Function GetMenu(ByVal typ As PWID.PACTwareEnumMenuTyp, ByVal node As PWID.IPACTwareProjectNode) As PWID.IPACTwareMenu Implements PWID.IPACTwareAddinKernel.GetMenu
         Dim pomenu As clsMenu
-        Dim poitem As clsMenuItem
 
         GetMenu = Nothing
         Try
@@ -117,8 +116,7 @@ Public Class clsAddin
                     pomenu = New clsMenu
                     ' The entry is checked while a window id is held, and clicking it then sends
                     ' UNLOAD; otherwise it sends LOAD.
-                    poitem = New clsMenuItem(m_MenuViewMonitorStr, m_MonitorWndId <> "", True, Nothing, Nothing, PWID.PACTwareEnumUserinterfaceType.PUITView, CStr(IIf(m_MonitorWndId <> "", CUIMONITORUNLOAD, CUIMONITORLOAD)))
-                    pomenu.Add(poitem)
+                    pomenu.Add(New clsMenuItem(m_MenuViewMonitorStr, m_MonitorWndId <> "", True, Nothing, Nothing, PWID.PACTwareEnumUserinterfaceType.PUITView, CStr(IIf(m_MonitorWndId <> "", CUIMONITORUNLOAD, CUIMONITORLOAD))))
             End Select
             GetMenu = pomenu
             Call TraceOut(Nothing)
