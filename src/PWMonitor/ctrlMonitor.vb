@@ -56,7 +56,7 @@ Public Class ctrlMonitor
         Dim prevline As String
         Dim res As String
         Dim first As Boolean
-        Dim q As Color
+        Dim lineColor As Color
 
         ' Debug entries are filtered here. Trace and message entries are filtered below and also
         ' in OnAdd before marshalling.
@@ -65,11 +65,11 @@ Public Class ctrlMonitor
                 If Not m_MonitorDebug Then
                     Exit Sub
                 End If
-                q = Color.Green
+                lineColor = Color.Green
             Case PACTwareEnumLogTyp.PACTwareLogTypError
-                q = Color.Red
+                lineColor = Color.Red
             Case Else
-                q = SystemColors.WindowText
+                lineColor = SystemColors.WindowText
         End Select
 
         If desc.Typ = PACTwareEnumLogTyp.PACTwareLogTypTrace Then
@@ -106,7 +106,7 @@ Public Class ctrlMonitor
             ' it is shown.
             If (line = "") And (rest = "") Then Exit While
 
-            Call OutputData(src, line, q)
+            Call OutputData(src, line, lineColor)
 
             first = False
             lineLen = 0
@@ -116,7 +116,7 @@ Public Class ctrlMonitor
             src = Space(Len(src))
         End While
         If (lineLen > 0) Then
-            Call OutputData(src, prevline, q)
+            Call OutputData(src, prevline, lineColor)
         End If
     End Sub
     Private Sub OutputData(ByVal prefix As String, ByVal data As String, ByVal color As Color)
