@@ -121,7 +121,6 @@ Public Class ctrlMonitor
     End Sub
     Private Sub OutputData(ByVal prefix As String, ByVal data As String, ByVal color As Color)
         Dim txt As String
-        Dim selectionStart As Int32
 
         If rtfComm.IsDisposed Then
             Exit Sub
@@ -140,8 +139,7 @@ Public Class ctrlMonitor
         End If
 
         ' select text end
-        selectionStart = rtfComm.TextLength
-        rtfComm.Select(selectionStart, 0)
+        rtfComm.Select(rtfComm.TextLength, 0)
         rtfComm.SelectionColor = color
         ' The source prefix is padded or cut to exactly CPREFIXLEN (12) characters. For example,
         ' "Log: " gets 7 trailing spaces, and a 20-character name loses its last 8.
@@ -184,10 +182,8 @@ Public Class ctrlMonitor
         ' replayed into the view.
         PWBOLog.AddEventSink(Me) ' receive events
         Dim i As Integer
-        Dim desc As IPACTwareLogDescriptor
         For i = 1 To PWBOLog.LogCount
-            desc = PWBOLog.LogItem(i)
-            Call AddToOutput(desc)
+            Call AddToOutput(PWBOLog.LogItem(i))
         Next
         SetLanguage()
         Return True
@@ -281,12 +277,10 @@ Public Class ctrlMonitor
 
 
     Private Sub btSave_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btSave.Click
-        Dim res As DialogResult
         Dim fileName As String
         Dim ftarget As Short
         Dim content As String
-        res = comdlgSave.ShowDialog()
-        If (res <> DialogResult.OK) Then
+        If (comdlgSave.ShowDialog() <> DialogResult.OK) Then
             Return
         End If
         fileName = comdlgSave.FileName
