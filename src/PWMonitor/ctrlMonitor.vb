@@ -56,7 +56,7 @@ Public Class ctrlMonitor
         Dim prevline As String
         Dim res As String
         Dim first As Boolean
-        Dim q As Color
+        Dim lineColor As Color
 
         ' Debug entries are filtered here. Trace and message entries are filtered below and also
         ' in OnAdd before marshalling.
@@ -65,11 +65,11 @@ Public Class ctrlMonitor
                 If Not m_MonitorDebug Then
                     Exit Sub
                 End If
-                q = Color.Green
+                lineColor = Color.Green
             Case PACTwareEnumLogTyp.PACTwareLogTypError
-                q = Color.Red
+                lineColor = Color.Red
             Case Else
-                q = SystemColors.WindowText
+                lineColor = SystemColors.WindowText
         End Select
 
         If desc.Typ = PACTwareEnumLogTyp.PACTwareLogTypTrace Then
@@ -106,7 +106,7 @@ Public Class ctrlMonitor
             ' it is shown.
             If (line = "") And (rest = "") Then Exit While
 
-            Call OutputData(src, line, q)
+            Call OutputData(src, line, lineColor)
 
             first = False
             lineLen = 0
@@ -116,12 +116,11 @@ Public Class ctrlMonitor
             src = Space(Len(src))
         End While
         If (lineLen > 0) Then
-            Call OutputData(src, prevline, q)
+            Call OutputData(src, prevline, lineColor)
         End If
     End Sub
     Private Sub OutputData(ByVal prefix As String, ByVal data As String, ByVal color As Color)
         Dim txt As String
-        Dim selectionStart As Int32
 
         If rtfComm.IsDisposed Then
             Exit Sub
@@ -140,8 +139,7 @@ Public Class ctrlMonitor
         End If
 
         ' select text end
-        selectionStart = rtfComm.TextLength
-        rtfComm.Select(selectionStart, 0)
+        rtfComm.Select(rtfComm.TextLength, 0)
         rtfComm.SelectionColor = color
         ' The source prefix is padded or cut to exactly CPREFIXLEN (12) characters. For example,
         ' "Log: " gets 7 trailing spaces, and a 20-character name loses its last 8.
@@ -184,10 +182,8 @@ Public Class ctrlMonitor
         ' replayed into the view.
         PWBOLog.AddEventSink(Me) ' receive events
         Dim i As Integer
-        Dim desc As IPACTwareLogDescriptor
         For i = 1 To PWBOLog.LogCount
-            desc = PWBOLog.LogItem(i)
-            Call AddToOutput(desc)
+            Call AddToOutput(PWBOLog.LogItem(i))
         Next
         SetLanguage()
         Return True
@@ -281,12 +277,10 @@ Public Class ctrlMonitor
 
 
     Private Sub btSave_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btSave.Click
-        Dim res As DialogResult
         Dim fileName As String
         Dim ftarget As Short
         Dim content As String
-        res = comdlgSave.ShowDialog()
-        If (res <> DialogResult.OK) Then
+        If (comdlgSave.ShowDialog() <> DialogResult.OK) Then
             Return
         End If
         fileName = comdlgSave.FileName
