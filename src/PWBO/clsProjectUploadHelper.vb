@@ -35,12 +35,12 @@ Friend Class clsProjectUploadHelper
             m_Progress.SetState(m_Progress.CurrentValue + 1, _
                                 m_CurrentNode.Caption)
 
-            ' Nodes not in online state 2 or 3 must be connected first. The user is asked, and a
-            ' No ends the whole batch.
-            If ((m_CurrentNode.OnlineState <> CType(2, PWID.PACTwareEnumNodeOnlineState)) And
-                (m_CurrentNode.OnlineState <> CType(3, PWID.PACTwareEnumNodeOnlineState))) Then
+            ' Nodes neither ONLINE_OPEN nor ONLINE_CLOSED must be connected first. The user is
+            ' asked, and a No ends the whole batch.
+            If ((m_CurrentNode.OnlineState <> PWID.PACTwareEnumNodeOnlineState.ONLINE_OPEN) And
+                (m_CurrentNode.OnlineState <> PWID.PACTwareEnumNodeOnlineState.ONLINE_CLOSED)) Then
                 If ShowMessage(205, _
-                               CType(36, PWID.PACTwareEnumMessageTypes), 0, m_CurrentNode.Caption) _
+                               PWID.PACTwareEnumMessageTypes.PACTwareMsgTypeQuestion, 0, m_CurrentNode.Caption) _
                 = PWID.PACTwareEnumMessageReturn.MSGRET_YES Then
                     retval = PWBO.Project.ConnectNode(CType(m_CurrentNode, PWID.IPACTwareDescriptor).id, m_ChildsFlag)
                 End If
