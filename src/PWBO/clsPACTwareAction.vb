@@ -234,9 +234,9 @@ Public Class clsPACTwareAction
                     End If
                     If Not project.RemoveNode(CType(node, IPACTwareDescriptor).id, clsGuid.GetGuid, False) Then
                         msg = node.Caption
-                        ' A reply of 7 stops the loop. Any other reply marks the node as destroyed
+                        ' A reply of No stops the loop. Any other reply marks the node as destroyed
                         ' and the loop goes on.
-                        If ShowMessage(200, PACTwareEnumMessageTypes.PWNT_ERROR, 0, msg) = 7 Then
+                        If ShowMessage(200, PACTwareEnumMessageTypes.PWNT_ERROR, 0, msg) = PACTwareEnumMessageReturn.PWMsg_Answer_No Then
                             NewProject = False
                             Exit Do
                         Else
