@@ -449,9 +449,9 @@ Public Class clsPWBO
 
             'Anmelden
             m_Name = ""
-            ' A role of 0 aborts startup, so no device object, catalogue or project is created.
+            ' A role of pcrNone aborts startup, so no device object, catalogue or project is created.
             m_UserRole = PWUA.Login(m_Name, "", "")
-            If m_UserRole = 0 Then
+            If m_UserRole = PWID.PACTwareEnumUserRole.pcrNone Then
                 Exit Function
             End If
 
