@@ -126,7 +126,7 @@ Public Class clsPACTwareAction
                 AddEventSink = False
             End Try
             If (AddEventSink = False) Then
-                Call modDebug.ShowData(1, "Eventsink already defined! (" & desc.id & ")")
+                Call modDebug.ShowData(modDebug.PROT_ERROR, "Eventsink already defined! (" & desc.id & ")")
             End If
 
             Call modDebug.TraceOut()

@@ -181,7 +181,7 @@ Public Class clsPWBO
 
             End Try
             If IPACTwareKernel_AddEventSink <> True Then
-                ShowData(1, "Eventsink already defined! (" & desc.id & ")")
+                ShowData(PROT_ERROR, "Eventsink already defined! (" & desc.id & ")")
             End If
             TraceOut(Nothing)
         Catch ex As Exception
@@ -722,7 +722,7 @@ Public Class clsPWBO
 
             End Try
             If IPACTwareErrorHandler_AddEventSink <> True Then
-                ShowData(1, "Eventsink already defined! (" & desc.id & ")")
+                ShowData(PROT_ERROR, "Eventsink already defined! (" & desc.id & ")")
             End If
             TraceOut(Nothing)
         Catch ex As Exception
@@ -858,7 +858,7 @@ Public Class clsPWBO
             End Try
 
             If AddEventSink <> True Then
-                ShowData(1, "Eventsink already defined! (" & desc.id & ")")
+                ShowData(PROT_ERROR, "Eventsink already defined! (" & desc.id & ")")
             End If
 
             TraceOut(Nothing)

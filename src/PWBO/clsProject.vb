@@ -252,7 +252,7 @@ Public Class clsProject
 
             'Trace add/remove of sinks
             If Not success Then
-                ShowData(1, "Eventsink already defined! (" & descrsink.id & ")")
+                ShowData(PROT_ERROR, "Eventsink already defined! (" & descrsink.id & ")")
             End If
 
             TraceOut(Nothing)

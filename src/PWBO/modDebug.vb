@@ -12,7 +12,7 @@ Friend Module modDebug
     ''' The typ values that ShowData is called with by name.
     ''' </summary>
     Public Enum TraceLevels
-        ' The other sink registrations report the same case with 1.
+        ' The other sink registrations report the same case with PROT_ERROR.
         dbWarning = PROT_ERROR
     End Enum
 
