@@ -24,19 +24,19 @@ Public Class clsProjectClipboard
     ''' </summary>
     Private Function IsValidParent(ByVal catalognod As PWID.IPACTwareCatalogueNode, ByVal parentnod As PWID.IPACTwareProjectNode)
         Dim res As Boolean = False
-        Dim prevproto As PWID.IPACTwareProtocolCollection = Nothing
-        Dim parprevproto As PWID.IPACTwareProtocolCollection = Nothing
+        Dim protcolrequ As PWID.IPACTwareProtocolCollection = Nothing
+        Dim protcolsupp As PWID.IPACTwareProtocolCollection = Nothing
 
         If parentnod Is Nothing Then
             res = (catalognod.RequiredProtocols.Count = 0)
         Else
-            prevproto = catalognod.RequiredProtocols
-            parprevproto = parentnod.CatalogueObject.SupportedProtocols
+            protcolrequ = catalognod.RequiredProtocols
+            protcolsupp = parentnod.CatalogueObject.SupportedProtocols
 
             res = False
-            For ix As Long = 1 To parprevproto.Count
-                For n As Long = 1 To prevproto.Count
-                    If parprevproto.Item(ix).Id = prevproto.Item(n).Id Then
+            For ix As Long = 1 To protcolsupp.Count
+                For n As Long = 1 To protcolrequ.Count
+                    If protcolsupp.Item(ix).Id = protcolrequ.Item(n).Id Then
                         res = True
                         Exit For
                     End If
@@ -50,7 +50,7 @@ Public Class clsProjectClipboard
 
     Private Sub AddClipboardNode(ByVal node As PWID.IPACTwareProjectNode, ByVal clipparent As PWID.IPACTwareProjectNode)
 
-        Dim a As PWID.IPACTwareProjectEvents
+        Dim callback As PWID.IPACTwareProjectEvents
         Dim nod As clsProjectNodeClipboard
         Dim i As Integer
 
@@ -60,8 +60,8 @@ Public Class clsProjectClipboard
         m_ProjectCollectionInt.Add(nod)
 
         For i = 1 To m_CallbackCol.Count
-            a = CType(m_CallbackCol.Item(i), PWID.IPACTwareProjectEvents)
-            a.OnAddProjectNode(PWUtil.clsGuid.GetGuid, CType(nod, PWID.IPACTwareDescriptor).Id)
+            callback = CType(m_CallbackCol.Item(i), PWID.IPACTwareProjectEvents)
+            callback.OnAddProjectNode(PWUtil.clsGuid.GetGuid, CType(nod, PWID.IPACTwareDescriptor).Id)
         Next
 
         For i = 1 To node.Childs.Count
@@ -72,24 +72,24 @@ Public Class clsProjectClipboard
 
 #Region "IPACTwareProjectEvents"
     Public Function AddEventSink(ByVal sink As PWID.IPACTwareProjectEvents) As Boolean Implements PWID.IPACTwareProject.AddEventSink
-        Dim a As Boolean = True
-        Dim id As PWID.IPACTwareDescriptor
+        Dim res As Boolean = True
+        Dim desc As PWID.IPACTwareDescriptor
 
         Try
             modDebug.TraceIn()
 
-            id = CType(sink, PWID.IPACTwareDescriptor)
+            desc = CType(sink, PWID.IPACTwareDescriptor)
 
             Try
                 ' Sinks are keyed by their descriptor Id. A second sink with the same Id is
                 ' rejected with False and a warning, whether Add returns False or throws.
-                a = m_CallbackCol.Add(sink, id.Id)
+                res = m_CallbackCol.Add(sink, desc.Id)
             Catch ex As System.Exception
-                a = False
+                res = False
             End Try
 
-            If Not a Then
-                modDebug.ShowData(modDebug.TraceLevels.dbWarning, "Eventsink already defined! (" & id.Id & ")")
+            If Not res Then
+                modDebug.ShowData(modDebug.TraceLevels.dbWarning, "Eventsink already defined! (" & desc.Id & ")")
             End If
 
             modDebug.TraceOut()
@@ -97,22 +97,22 @@ Public Class clsProjectClipboard
             modDebug.ShowExeption(ex)
         End Try
 
-        Return a
+        Return res
     End Function
 
     Public Function RemoveEventSink(ByVal sink As PWID.IPACTwareProjectEvents) As Boolean Implements PWID.IPACTwareProject.RemoveEventSink
-        Dim a As Boolean = True
-        Dim id As PWID.IPACTwareDescriptor
+        Dim res As Boolean = True
+        Dim desc As PWID.IPACTwareDescriptor
 
         Try
             modDebug.TraceIn()
 
-            id = CType(sink, PWID.IPACTwareDescriptor)
+            desc = CType(sink, PWID.IPACTwareDescriptor)
 
             Try
                 ' An Id that is not registered is ignored, and the result stays True.
-                m_CallbackCol.Remove(id.Id)
-                a = True
+                m_CallbackCol.Remove(desc.Id)
+                res = True
             Catch ex As System.Exception
             End Try
 
@@ -121,7 +121,7 @@ Public Class clsProjectClipboard
             modDebug.ShowExeption(ex)
         End Try
 
-        Return a
+        Return res
     End Function
 #End Region
 #Region "IPACTwareProjectInt"
@@ -316,7 +316,7 @@ Public Class clsProjectClipboard
     ''' </summary>
     Public Function AddProjectNode(ByVal node As PWID.IPACTwareProjectNode) As Boolean Implements PWID.IPACTwareProjectInt.AddProjectNode
         Dim res As Boolean = False
-        Dim a As PWID.IPACTwareProjectEvents
+        Dim callback As PWID.IPACTwareProjectEvents
         Dim i As Integer
         Dim ix As Integer
 
@@ -328,8 +328,8 @@ Public Class clsProjectClipboard
             ' by Id.
             For ix = m_ProjectCollection.Count To 1 Step -1
                 For i = 1 To m_CallbackCol.Count
-                    a = CType(m_CallbackCol.Item(i), PWID.IPACTwareProjectEvents)
-                    a.OnRemoveProjectNode(PWUtil.clsGuid.GetGuid, CType(m_ProjectCollection.Item(ix), PWID.IPACTwareDescriptor).Id)
+                    callback = CType(m_CallbackCol.Item(i), PWID.IPACTwareProjectEvents)
+                    callback.OnRemoveProjectNode(PWUtil.clsGuid.GetGuid, CType(m_ProjectCollection.Item(ix), PWID.IPACTwareDescriptor).Id)
                 Next
                 m_ProjectCollectionInt.Remove(m_ProjectCollection.Item(ix))
             Next
