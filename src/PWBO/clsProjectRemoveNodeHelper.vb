@@ -116,17 +116,17 @@ Friend Class clsProjectRemoveNodeHelper
             nodeobj = CType(m_CurrentNode, PWID.IPACTwareProjectNodeInt)
 
             '--- call Callback
-            Dim project As PWUtil.clsCollection = _
+            Dim callbackcol As PWUtil.clsCollection = _
                 CType(PWBO.Project, clsProject).CallbackCol
             Dim index As Long
             ' Listeners are asked in order and the first refusal stops the loop. A Nothing entry
             ' counts as approval.
             childok = True
-            For index = 1 To project.Count
-                Dim parray As PWID.IPACTwareProjectEvents = _
-                    CType(project.Item(index, Nothing), PWID.IPACTwareProjectEvents)
-                If Not parray Is Nothing Then
-                    childok = parray.RemoveProjectNodeValid(m_RefId, CType(m_CurrentNode, PWID.IPACTwareDescriptor).id)
+            For index = 1 To callbackcol.Count
+                Dim callback As PWID.IPACTwareProjectEvents = _
+                    CType(callbackcol.Item(index, Nothing), PWID.IPACTwareProjectEvents)
+                If Not callback Is Nothing Then
+                    childok = callback.RemoveProjectNodeValid(m_RefId, CType(m_CurrentNode, PWID.IPACTwareDescriptor).id)
                     If (childok) Then
                         Continue For
                     Else
