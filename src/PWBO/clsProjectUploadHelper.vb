@@ -289,10 +289,10 @@ Friend Class clsProjectUploadHelper
                 ' Every uploaded node is announced, the last one too.
                 Dim col As PWUtil.clsCollection = CType(PWBO.Project, clsProject).CallbackCol
                 Dim index As Integer
-                Dim pin As PWID.IPACTwareProjectEvents
+                Dim callback As PWID.IPACTwareProjectEvents
                 For index = 1 To CInt(col.Count)
-                    pin = CType(col.Item(index, Nothing), PWID.IPACTwareProjectEvents)
-                    pin.OnUploadNode(CType(m_CurrentNode, PWID.IPACTwareDescriptor).id, True)
+                    callback = CType(col.Item(index, Nothing), PWID.IPACTwareProjectEvents)
+                    callback.OnUploadNode(CType(m_CurrentNode, PWID.IPACTwareDescriptor).id, True)
                 Next
 
                 If (childok) AndAlso (m_Col.Count = 0) Then
