@@ -147,18 +147,18 @@ Public Class clsCatalogueNodeCollection
 
     Friend Sub SaveCatalogue()
         Dim xdoc As New XmlDocument
-        Dim variables As XmlElement
+        Dim ParentEl As XmlElement
         Dim sect As XmlElement
         Dim CatNode As IPACTwareCatalogueNode
         Dim attr As XmlAttribute
         Dim Desc As IPACTwareDescriptor
         Dim Cntr As Int64
         Dim pdat As IPACTwarePersistentData
-        Dim Varlet As XmlElement
+        Dim DataEl As XmlElement
         Dim data As String
         Desc = PWBO
-        variables = xdoc.CreateElement(CCAT_ROOT)
-        xdoc.AppendChild(variables)
+        ParentEl = xdoc.CreateElement(CCAT_ROOT)
+        xdoc.AppendChild(ParentEl)
         sect = xdoc.CreateElement(CCAT_MAIN)
         attr = xdoc.CreateAttribute("Id")
         attr.Value = Desc.id
@@ -169,11 +169,11 @@ Public Class clsCatalogueNodeCollection
         attr = xdoc.CreateAttribute(CCAT_VERSION)
         attr.Value = CCATALOGUE_VERSION
         sect.Attributes.Append(attr)
-        variables.AppendChild(sect)
+        ParentEl.AppendChild(sect)
         sect = xdoc.CreateElement("Nodes")
-        variables.AppendChild(sect)
+        ParentEl.AppendChild(sect)
         ' From here on, nodes are appended under Nodes, not under the root.
-        variables = sect
+        ParentEl = sect
 
         ' The Collection is 1-based.
         For Cntr = 1 To m_CatalogueNodeCol.Count
@@ -182,7 +182,7 @@ Public Class clsCatalogueNodeCollection
             ' Str(1) gives " 1", so Trim yields "Node1". Reading ignores these names and walks the
             ' siblings in order.
             sect = xdoc.CreateElement("Node" & Trim(Str(Cntr)))
-            variables.AppendChild(sect)
+            ParentEl.AppendChild(sect)
             attr = xdoc.CreateAttribute("Id")
             attr.Value = Desc.id
             sect.Attributes.Append(attr)
@@ -199,11 +199,11 @@ Public Class clsCatalogueNodeCollection
 
             ' The blob goes back through CreateCatalogueNodeFromBlob of the same device on load.
             data = pdat.GetData
-            Varlet = xdoc.CreateElement("NodeData")
+            DataEl = xdoc.CreateElement("NodeData")
             attr = xdoc.CreateAttribute("Data")
             attr.Value = data
-            Varlet.Attributes.Append(attr)
-            sect.AppendChild(Varlet)
+            DataEl.Attributes.Append(attr)
+            sect.AppendChild(DataEl)
         Next
 
         ' The file is opened only once the whole document is built, so a node that throws above
