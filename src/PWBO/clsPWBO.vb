@@ -181,7 +181,7 @@ Public Class clsPWBO
 
             End Try
             If IPACTwareKernel_AddEventSink <> True Then
-                ShowData(1, "Eventsink already defined! (" & desc.id & ")")
+                ShowData(PROT_ERROR, "Eventsink already defined! (" & desc.id & ")")
             End If
             TraceOut(Nothing)
         Catch ex As Exception
@@ -449,9 +449,9 @@ Public Class clsPWBO
 
             'Anmelden
             m_Name = ""
-            ' A role of 0 aborts startup, so no device object, catalogue or project is created.
+            ' A role of pcrNone aborts startup, so no device object, catalogue or project is created.
             m_UserRole = PWUA.Login(m_Name, "", "")
-            If m_UserRole = 0 Then
+            If m_UserRole = PWID.PACTwareEnumUserRole.pcrNone Then
                 Exit Function
             End If
 
@@ -722,7 +722,7 @@ Public Class clsPWBO
 
             End Try
             If IPACTwareErrorHandler_AddEventSink <> True Then
-                ShowData(1, "Eventsink already defined! (" & desc.id & ")")
+                ShowData(PROT_ERROR, "Eventsink already defined! (" & desc.id & ")")
             End If
             TraceOut(Nothing)
         Catch ex As Exception
@@ -858,7 +858,7 @@ Public Class clsPWBO
             End Try
 
             If AddEventSink <> True Then
-                ShowData(1, "Eventsink already defined! (" & desc.id & ")")
+                ShowData(PROT_ERROR, "Eventsink already defined! (" & desc.id & ")")
             End If
 
             TraceOut(Nothing)

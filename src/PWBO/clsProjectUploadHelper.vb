@@ -35,12 +35,12 @@ Friend Class clsProjectUploadHelper
             m_Progress.SetState(m_Progress.CurrentValue + 1, _
                                 m_CurrentNode.Caption)
 
-            ' Nodes not in online state 2 or 3 must be connected first. The user is asked, and a
-            ' No ends the whole batch.
-            If ((m_CurrentNode.OnlineState <> CType(2, PWID.PACTwareEnumNodeOnlineState)) And
-                (m_CurrentNode.OnlineState <> CType(3, PWID.PACTwareEnumNodeOnlineState))) Then
+            ' Nodes neither ONLINE_OPEN nor ONLINE_CLOSED must be connected first. The user is
+            ' asked, and a No ends the whole batch.
+            If ((m_CurrentNode.OnlineState <> PWID.PACTwareEnumNodeOnlineState.ONLINE_OPEN) And
+                (m_CurrentNode.OnlineState <> PWID.PACTwareEnumNodeOnlineState.ONLINE_CLOSED)) Then
                 If ShowMessage(205, _
-                               CType(36, PWID.PACTwareEnumMessageTypes), 0, m_CurrentNode.Caption) _
+                               PWID.PACTwareEnumMessageTypes.PACTwareMsgTypeQuestion, 0, m_CurrentNode.Caption) _
                 = PWID.PACTwareEnumMessageReturn.MSGRET_YES Then
                     retval = PWBO.Project.ConnectNode(CType(m_CurrentNode, PWID.IPACTwareDescriptor).id, m_ChildsFlag)
                 End If
@@ -289,10 +289,10 @@ Friend Class clsProjectUploadHelper
                 ' Every uploaded node is announced, the last one too.
                 Dim col As PWUtil.clsCollection = CType(PWBO.Project, clsProject).CallbackCol
                 Dim index As Integer
-                Dim pin As PWID.IPACTwareProjectEvents
+                Dim callback As PWID.IPACTwareProjectEvents
                 For index = 1 To CInt(col.Count)
-                    pin = CType(col.Item(index, Nothing), PWID.IPACTwareProjectEvents)
-                    pin.OnUploadNode(CType(m_CurrentNode, PWID.IPACTwareDescriptor).id, True)
+                    callback = CType(col.Item(index, Nothing), PWID.IPACTwareProjectEvents)
+                    callback.OnUploadNode(CType(m_CurrentNode, PWID.IPACTwareDescriptor).id, True)
                 Next
 
                 If (childok) AndAlso (m_Col.Count = 0) Then
