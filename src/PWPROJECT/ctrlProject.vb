@@ -291,7 +291,7 @@ Public Class ctrlProject
                     End If
                 Next i
             End If
-            If CBool(connected) <> Me.m_Connected Then
+            If connected <> Me.m_Connected Then
                 m_Connected = connected
                 If connected = True Then
                     ' Nodes(0) is the host PC node, so the tree must not be empty here.
@@ -328,7 +328,7 @@ Public Class ctrlProject
                 Dim parentid As String = ""
                 Dim validadd As Boolean = True
                 Dim prjnod As IPACTwareProjectNode
-                Dim prner As IPACTwareProjectNode
+                Dim parentnod As IPACTwareProjectNode
                 Dim nod1 As TreeNode
                 Dim nod2 As TreeNode
                 Dim nod3 As TreeNode
@@ -341,13 +341,13 @@ Public Class ctrlProject
                     ' to the nearest visible one. If none is visible, parentid stays "" and
                     ' the node goes under the host PC.
                     If prjnod.Parents.Count > 0 Then
-                        prner = prjnod.Parents.Item(1)
+                        parentnod = prjnod.Parents.Item(1)
                         Do
-                            If prner.Visible = True Then
-                                parentid = prner.id
+                            If parentnod.Visible = True Then
+                                parentid = parentnod.id
                                 Exit Do
-                            ElseIf prner.Parents.Count > 0 Then
-                                prner = prner.Parents.Item(1)
+                            ElseIf parentnod.Parents.Count > 0 Then
+                                parentnod = parentnod.Parents.Item(1)
                             Else
                                 Exit Do
                             End If
@@ -622,8 +622,7 @@ Public Class ctrlProject
     End Sub
 
     Public Function ScanDeviceCatalogueValid() As Boolean Implements IPACTwareKernelEvents.ScanDeviceCatalogueValid
-        Dim valid As Boolean = True
-        Return valid
+        Return True
     End Function
 
     Public Sub OnMoveProjectNode(ByVal id As String, ByVal newparentid As String, ByVal oldparentid As String) Implements IPACTwareProjectEvents.OnMoveProjectNode
@@ -648,13 +647,11 @@ Public Class ctrlProject
     ''' True.
     ''' </summary>
     Public Function AddProjectNodeValid(ByVal refid As String, ByVal parentid As String, ByVal catalogueid As String) As Boolean Implements IPACTwareProjectEvents.AddProjectNodeValid
-        Dim valid As Boolean = True
-        Return valid
+        Return True
     End Function
 
     Public Function DisconnectNodeValid(ByVal id As String) As Boolean Implements IPACTwareProjectEvents.DisconnectNodeValid
-        Dim valid As Boolean = True
-        Return valid
+        Return True
     End Function
 
     Public Sub OnAddProjectNode(ByVal refid As String, ByVal id As String) Implements IPACTwareProjectEvents.OnAddProjectNode
@@ -700,8 +697,7 @@ Public Class ctrlProject
     End Sub
 
     Public Function RemoveProjectNodeValid(ByVal refid As String, ByVal id As String) As Boolean Implements IPACTwareProjectEvents.RemoveProjectNodeValid
-        Dim valid As Boolean = True
-        Return valid
+        Return True
     End Function
     ''' <summary>
     ''' Set in IPACTwareControl_Initialise from the user role, for indexes 0 to 4. Index 3 gates
@@ -866,7 +862,7 @@ Public Class ctrlProject
         Try
             TraceIn()
             Dim effect As DragDropEffects
-            effect = 0
+            effect = DragDropEffects.None
             Dim catalogid As String
             Dim catalogobj As IPACTwareCatalogueNode
             Dim treenod As TreeNode
@@ -913,7 +909,7 @@ Public Class ctrlProject
             TraceIn()
             Dim catalogid As String
             Dim catalogobj As IPACTwareCatalogueNode
-            Dim parentid As String = ""
+            Dim catid As String = ""
             Dim prjid As String = ""
             Dim treenod As TreeNode
             Dim prjnod As IPACTwareProjectNode
@@ -940,15 +936,15 @@ Public Class ctrlProject
                     If treenod Is Nothing = False Then
                         ' The same check as in DragOver is repeated before anything is added.
                         If IsValidParent(catalogobj, m_PWBO.Project.GetProjectNode(treenod.Tag)) Then
-                            ' A catalogue drop passes the catalogue id in parentid with an
+                            ' A catalogue drop passes the catalogue id in catid with an
                             ' empty prjid. A clipboard drop passes the node id in prjid with
-                            ' an empty parentid.
+                            ' an empty catid.
                             If prjid = "" Then
-                                parentid = catalogobj.id
+                                catid = catalogobj.id
                             End If
                             ' Only the kernel is changed here. The tree node appears when
                             ' OnAddProjectNode comes back.
-                            m_PWBO.Project.AddProjectNode(treenod.Tag, prjid, parentid, clsGuid.GetGuid)
+                            m_PWBO.Project.AddProjectNode(treenod.Tag, prjid, catid, clsGuid.GetGuid)
 
                         End If
                     End If
