@@ -136,21 +136,21 @@ Partial Public Class ctrlClipboard
     ''' at the root nodes.
     ''' </summary>
     Private Function GetNodeById(ByVal node As TreeNode, ByVal id As String) As TreeNode
-        Dim mod1 As TreeNode
-        Dim mod2 As TreeNodeCollection
+        Dim nod1 As TreeNode
+        Dim nodes As TreeNodeCollection
 
         If Not (node Is Nothing) Then
             If node.Tag = id Then
                 Return node
             Else
-                mod2 = node.Nodes
+                nodes = node.Nodes
             End If
         Else
-            mod2 = treeProject.Nodes
+            nodes = treeProject.Nodes
         End If
 
-        For Each mod1 In mod2
-            node = GetNodeById(mod1, id)
+        For Each nod1 In nodes
+            node = GetNodeById(nod1, id)
             If Not (node Is Nothing) Then
                 Return node
             End If
@@ -160,25 +160,21 @@ Partial Public Class ctrlClipboard
     End Function
 
     Private Sub SetNodeCaption(ByVal node As TreeNode, ByVal prjnode As PWID.IPACTwareProjectNode)
-        Dim text As String
-
-        text = ""
-        text = prjnode.Caption
-        node.Text = text
+        node.Text = prjnode.Caption
     End Sub
 
     Private Sub AddProjectNode(ByVal id As String)
         Dim imageindex As Long
         Dim treenode As TreeNode
         Dim newtreenode As TreeNode
-        Dim cptyp As String
+        Dim parentid As String
         Dim node As PWID.IPACTwareProjectNode
         Dim newprjnod As PWID.IPACTwareProjectNode
 
         Try
             TraceIn()
             If Not m_Disposed Then
-                cptyp = ""
+                parentid = ""
                 newprjnod = m_PWBO.Clipboard.GetProjectNode(id)
                 If newprjnod.Visible Then
                     If newprjnod.Parents.Count > 0 Then
@@ -188,7 +184,7 @@ Partial Public Class ctrlClipboard
                         ' top level when there is none.
                         Do While True
                             If node.Visible Then
-                                cptyp = node.id
+                                parentid = node.id
                                 Exit Do
                             ElseIf node.Parents.Count > 0 Then
                                 node = node.Parents.Item(1)
@@ -200,7 +196,7 @@ Partial Public Class ctrlClipboard
 
                     ' The ancestor must already be in the tree; an entry listed before its parent
                     ' in the clipboard collection is added at the top level.
-                    treenode = GetNodeById(Nothing, cptyp)
+                    treenode = GetNodeById(Nothing, parentid)
                     If Not newprjnod.Icon Is Nothing Then
                         Me.imgTree.Images.Add(newprjnod.Icon)
                         imageindex = Me.imgTree.Images.Count - 1
@@ -264,7 +260,7 @@ Partial Public Class ctrlClipboard
     ' ----------------------------------------------------------------------------------------
     Private Sub DeleteProjectNode(ByVal id As String)
         Dim treenode As TreeNode
-        Dim mod1 As TreeNode
+        Dim nod1 As TreeNode
         Dim found As Boolean
 
         Try
@@ -284,7 +280,7 @@ Partial Public Class ctrlClipboard
 
                 ' The loop only tests whether any top-level node is left; Paste is disabled when
                 ' the tree is empty and never enabled here.
-                For Each mod1 In treeProject.Nodes
+                For Each nod1 In treeProject.Nodes
                     found = True
                     Exit For
                 Next
@@ -720,7 +716,7 @@ Partial Public Class ctrlClipboard
                 If m_PWBO.SelectedProjectNode Is Nothing Then
                     projectnodeid = ""
                 Else
-                    projectnodeid = CStr(m_PWBO.SelectedProjectNode.id)
+                    projectnodeid = m_PWBO.SelectedProjectNode.id
                 End If
                 ' A new GUID is generated on every paste, so pasting the same entry twice never
                 ' reuses one.
