@@ -51,7 +51,7 @@ Public Class ctrlDeviceCatalogue
     ''' <summary>
     ''' One slot per CTYPE value, 0 to 6.
     ''' </summary>
-    Dim m_TypeDescriptionStr(6) As String
+    Dim m_TypeDescriptionStr(CTYPE_PROTOCOL) As String
 
     Dim m_PWWindow As PWID.IPACTwareWindow
     Dim m_PWEvent As PWID.IPACTwareControlEvents
@@ -198,7 +198,7 @@ Public Class ctrlDeviceCatalogue
         Dim prc As PWID.IPACTwareProtocolCollection
         Dim skpro As String
         Dim bshow As Boolean
-        Dim iniflg As String
+        Dim inifile As String
         Dim iniset As String
 
         Try
@@ -229,28 +229,25 @@ Public Class ctrlDeviceCatalogue
                 IDevice = 0
                 IDriver = 0
                 ' Only whether each kind occurs matters, so the scan stops once all three counters
-                ' are non-zero. The counter names differ from the other trees. Here IDriver counts
-                ' entries with both required and supported protocols and yields the Gateway node,
-                ' while Igate counts supported-only entries and yields the Driver node. The node
-                ' tags still match the classification in Tree_AfterSelect.
+                ' are non-zero. The node tags match the classification in Tree_AfterSelect.
                 For i = 1 To pwcat.Count
                     pwcatnode = pwcat.Item(i)
                     If Not pwcatnode.PrivateNode And ((pwcatnode.Visible) Or bshow) Then
                         If pwcatnode.RequiredProtocols.Count > 0 Then
                             If pwcatnode.SupportedProtocols.Count > 0 Then
-                                IDriver = IDriver + 1
+                                Igate = Igate + 1
                             Else
                                 IDevice = IDevice + 1
                             End If
                         ElseIf pwcatnode.SupportedProtocols.Count > 0 Then
-                            Igate = Igate + 1
+                            IDriver = IDriver + 1
                         End If
                         If Igate > 0 And IDevice > 0 And IDriver > 0 Then
                             Exit For
                         End If
                     End If
                 Next
-                If Igate > 0 Then
+                If IDriver > 0 Then
                     tnchild = .Add(m_DriverStr)
                     With tnchild
                         .ImageIndex = CINTERFACE
@@ -258,7 +255,7 @@ Public Class ctrlDeviceCatalogue
                         .Tag = CTYPE_INTERFACE
                     End With
                 End If
-                If IDriver > 0 Then
+                If Igate > 0 Then
                     tnchild = .Add(m_GatewayStr)
                     With tnchild
                         .ImageIndex = CGATEWAY
@@ -295,20 +292,20 @@ Public Class ctrlDeviceCatalogue
                             sk = pwcatnode.Vendor
                             tnchild = .Add(sk)
 
-                            iniflg = m_Source.PACTware.Path & "ICONS\ICONS.INI"
+                            inifile = m_Source.PACTware.Path & "ICONS\ICONS.INI"
                             iniset = "VENDORICONS"
 
-                            skid = PWUtil.clsInifile.GetSettingIni(iniflg, iniset, pwcatnode.Vendor, "")
+                            skid = PWUtil.clsInifile.GetSettingIni(inifile, iniset, pwcatnode.Vendor, "")
                             If skid <> "" Then
                                 Try
                                     img = Drawing.Image.FromFile(m_Source.PACTware.Path & "ICONS\" & skid)
                                     imgTree.Images.Add(img)
                                     iIndex = imgTree.Images.Count - 1
                                 Catch ex As Exception
-                                    iIndex = 5
+                                    iIndex = CPACTWARE
                                 End Try
                             Else
-                                iIndex = 5
+                                iIndex = CPACTWARE
                             End If
 
                             With tnchild
@@ -629,7 +626,7 @@ Public Class ctrlDeviceCatalogue
         Dim ipro As Integer
         Dim i As Integer
         Dim k As Integer
-        Dim sklel As PWID.IPACTwareControlInformation
+        Dim ctlinfo As PWID.IPACTwareControlInformation
         Dim skeid As String
         Dim ex As Exception
 
@@ -642,12 +639,12 @@ Public Class ctrlDeviceCatalogue
         ' non-empty editor ProgId. A failing cast counts as no editor.
         If Not pwcatnode Is Nothing Then
             Try
-                sklel = pwcatnode
+                ctlinfo = pwcatnode
             Catch ex
-                sklel = Nothing
+                ctlinfo = Nothing
             End Try
-            If Not sklel Is Nothing Then
-                skeid = sklel.GetUserInterfaceProgId(PWID.PACTwareEnumUserinterfaceType.pacEditor, "")
+            If Not ctlinfo Is Nothing Then
+                skeid = ctlinfo.GetUserInterfaceProgId(PWID.PACTwareEnumUserinterfaceType.pacEditor, "")
                 bsel = (skeid <> "")
             End If
         End If
@@ -957,11 +954,11 @@ Public Class ctrlDeviceCatalogue
     Private Sub Tree_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles treeTyp.AfterSelect, _
         treeCompany.AfterSelect, treeGroup.AfterSelect, treeProtocoll.AfterSelect
         Dim desc As String
-        Dim m_typeStr As Long
+        Dim cattyp As Long
         Dim typ As Long
         Dim itm As System.Windows.Forms.ListViewItem
         Dim GroupStr As String
-        Dim id As Long
+        Dim iIndex As Long
         Dim pwcatnode As PWID.IPACTwareCatalogueNode
         Dim pwcollection As PWID.IPACTwareCatalogueNodeCollection
         Dim vendorStr As String
@@ -1056,20 +1053,20 @@ Public Class ctrlDeviceCatalogue
                     bfound = False
                     ' The vendor comparison ignores case; the group comparison does not.
                     If (vendorStr = "" Or String.Compare(vendorStr, pwcatnode.Vendor, True) = 0) And (GroupStr = "" Or GroupStr = pwcatnode.Group) Then
-                        m_typeStr = -1
+                        cattyp = -1
                         If pwcatnode.RequiredProtocols.Count > 0 Then
                             If pwcatnode.SupportedProtocols.Count > 0 Then
-                                m_typeStr = CTYPE_GATEWAY
+                                cattyp = CTYPE_GATEWAY
                             Else
-                                m_typeStr = CTYPE_DEVICE
+                                cattyp = CTYPE_DEVICE
                             End If
                         ElseIf pwcatnode.SupportedProtocols.Count > 0 Then
-                            m_typeStr = CTYPE_INTERFACE
+                            cattyp = CTYPE_INTERFACE
                         End If
                         ' Entries that neither require nor support a protocol keep -1 and pass
                         ' every type filter.
-                        If typ >= 0 And m_typeStr >= 0 Then
-                            If m_typeStr = typ Then
+                        If typ >= 0 And cattyp >= 0 Then
+                            If cattyp = typ Then
                                 bfound = True
                             End If
                         Else
@@ -1083,18 +1080,18 @@ Public Class ctrlDeviceCatalogue
                 Try
                     ' When no icon is mapped for the descriptor id, Item throws and the type image
                     ' is used instead.
-                    id = m_ImageMapCol.Item(CType(pwcatnode, PWID.IPACTwareDescriptor).id)
+                    iIndex = m_ImageMapCol.Item(CType(pwcatnode, PWID.IPACTwareDescriptor).id)
                 Catch ex
-                    Select Case m_typeStr
+                    Select Case cattyp
                         Case CTYPE_INTERFACE
-                            id = CINTERFACE
+                            iIndex = CINTERFACE
                         Case CTYPE_GATEWAY
-                            id = CGATEWAY
+                            iIndex = CGATEWAY
                         Case Else
-                            id = CDEVICE
+                            iIndex = CDEVICE
                     End Select
                 End Try
-                itm.ImageIndex = id
+                itm.ImageIndex = iIndex
                 desc = ""
                 ' Required protocol names are joined with "; ", for example "A; B". The sub-items
                 ' follow the column order: name, protocol, vendor, group.
@@ -1124,16 +1121,16 @@ Public Class ctrlDeviceCatalogue
 
     Private Sub TreeMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles treeTyp.MouseDown, _
         treeProtocoll.MouseDown, treeGroup.MouseDown, treeCompany.MouseDown
-        Dim skind As System.Windows.Forms.TreeView
+        Dim tree As System.Windows.Forms.TreeView
         Dim tn As System.Windows.Forms.TreeNode
 
-        skind = sender
+        tree = sender
 
         ' Any mouse button selects the node under the pointer, so a right click also changes the
         ' selection and refills the list.
-        tn = skind.GetNodeAt(New Point(e.X, e.Y))
+        tn = tree.GetNodeAt(New Point(e.X, e.Y))
         If Not tn Is Nothing Then
-            skind.SelectedNode = tn
+            tree.SelectedNode = tn
         End If
 
     End Sub
